@@ -29,6 +29,7 @@ namespace prjRFMApp
 			// 顧客ＩＤ
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
