@@ -72,27 +72,27 @@ namespace prjRFMApp
 			NumericUpDown5 = addNumeric(gbR, 200, 20, 1, 100, 1);
 			gbR.Controls.Add(new Label { Text = "取得件数", Location = new System.Drawing.Point(140, 22), AutoSize = true });
 			RadioButton13 = addRadio(gbR, "等間隔分割", 6, 46, true);
-			RadioButton2 = addRadio(gbR, "等数分割", 110, 46, false);
-			RadioButton1 = addRadio(gbR, "固定分割点", 200, 46, false);
-			Button4 = addButton(gbR, "等数", 300, 44, 60);
+			RadioButton2 = addRadio(gbR, "等数分割", 120, 46, false);
+			RadioButton1 = addRadio(gbR, "固定分割点", 228, 46, false);
+			Button4 = addButton(gbR, "等数", 322, 44, 46);
 			DataGridView1 = addGrid(gbR);
 
 			GroupBox gbF = addGroup(this, "F（購買回数）", 376, 192, 376, 180);
 			NumericUpDown6 = addNumeric(gbF, 60, 20, 1, 20, 5);
 			gbF.Controls.Add(new Label { Text = "グループ数", Location = new System.Drawing.Point(6, 22), AutoSize = true });
 			RadioButton3 = addRadio(gbF, "等間隔分割", 6, 46, true);
-			RadioButton7 = addRadio(gbF, "等数分割", 110, 46, false);
-			RadioButton4 = addRadio(gbF, "固定分割点", 200, 46, false);
-			Button5 = addButton(gbF, "等数", 300, 44, 60);
+			RadioButton7 = addRadio(gbF, "等数分割", 120, 46, false);
+			RadioButton4 = addRadio(gbF, "固定分割点", 228, 46, false);
+			Button5 = addButton(gbF, "等数", 322, 44, 46);
 			DataGridView2 = addGrid(gbF);
 
 			GroupBox gbM = addGroup(this, "M（購買額合計）", 376, 376, 376, 180);
 			NumericUpDown7 = addNumeric(gbM, 60, 20, 1, 20, 5);
 			gbM.Controls.Add(new Label { Text = "グループ数", Location = new System.Drawing.Point(6, 22), AutoSize = true });
 			RadioButton5 = addRadio(gbM, "等間隔分割", 6, 46, true);
-			RadioButton14 = addRadio(gbM, "等数分割", 110, 46, false);
-			RadioButton6 = addRadio(gbM, "固定分割点", 200, 46, false);
-			Button6 = addButton(gbM, "等数", 300, 44, 60);
+			RadioButton14 = addRadio(gbM, "等数分割", 120, 46, false);
+			RadioButton6 = addRadio(gbM, "固定分割点", 228, 46, false);
+			Button6 = addButton(gbM, "等数", 322, 44, 46);
 			DataGridView3 = addGrid(gbM);
 
 			Button1 = addButton(this, "OK", 8, 500, 80);
