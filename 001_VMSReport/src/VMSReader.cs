@@ -9,7 +9,6 @@
  * strings and the node-name array, all reloaded by SetRootPath, plus the common option file name,
  * which the two-argument constructor stores on Constants.
  */
-using VMSDLLNode;
 using System;
 using System.Collections;
 using System.Windows.Forms;
