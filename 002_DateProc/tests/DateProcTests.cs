@@ -28,7 +28,12 @@ namespace DateProc.Tests
         int Run(string settings, out string output)
         {
             File.WriteAllText(Path.Combine(dir, "settings.txt"), "ResultTable=result.csv\nFromTable=from.csv\nHeaderInfo=Yes\nFromDateFormat=yyyy/MM/dd\nToDateFormat=yyyy/MM/dd\n" + settings);
-            var psi = new ProcessStartInfo("mono", "\"" + typeof(CalcDate).Assembly.Location + "\" settings.txt")
+            return Exec("settings.txt", out output);
+        }
+
+        int Exec(string args, out string output)
+        {
+            var psi = new ProcessStartInfo("mono", "\"" + typeof(CalcDate).Assembly.Location + "\" " + args)
             { WorkingDirectory = dir, UseShellExecute = false, RedirectStandardOutput = true };
             using (var p = Process.Start(psi))
             {
@@ -100,14 +105,9 @@ namespace DateProc.Tests
         [Test]
         public void MissingArgumentOrSettingsFileExits()
         {
-            var exe = typeof(CalcDate).Assembly.Location;
-            foreach (var args in new[] { "", "missing.txt" })
-            {
-                var p = Process.Start(new ProcessStartInfo("mono", "\"" + exe + "\" " + args) { WorkingDirectory = dir, UseShellExecute = false, RedirectStandardOutput = true });
-                p.StandardOutput.ReadToEnd();
-                p.WaitForExit();
-                Assert.AreEqual(args == "" ? 1 : 7, p.ExitCode);
-            }
+            string output;
+            Assert.AreEqual(1, Exec("", out output));
+            Assert.AreEqual(7, Exec("missing.txt", out output));
         }
     }
 }
