@@ -667,6 +667,12 @@ Partial Public Class ScriptGUI
         scriptGUISetSize()
     End Sub
 
+    ' Mono scales the controls for AutoScaleBaseSize after the form's own resize has placed them,
+    ' which pushes the buttons off the form; placing them again once loaded undoes that.
+    Private Sub ScriptGUI_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        scriptGUISetSize()
+    End Sub
+
     '******************************************************************************
     '　機能： スクリプト設定ダイアログがCloseされる時
     '　入力：sender:イベント発生元　e:イベントデータを格納しているオブジェクト
