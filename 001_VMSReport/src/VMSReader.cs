@@ -184,7 +184,7 @@ namespace VMSReport
 
             // The base file is optional: if it is absent, the title and description stay empty and
             // only the ".display" file can supply values.
-            strPath = GetRootPath() + "\\" + Constants.CommonOptionFileName;
+            strPath = GetRootPath() + Path.DirectorySeparatorChar + Constants.CommonOptionFileName;
 
             // データ抽出
             if (System.IO.File.Exists(strPath))
@@ -227,7 +227,7 @@ namespace VMSReport
 
             // The display twin is the base file name with ".display" appended (a name X becomes
             // X.display); its values go only into the Display fields.
-            strPath = GetRootPath() + "\\" + Constants.CommonOptionFileName + ".display";
+            strPath = GetRootPath() + Path.DirectorySeparatorChar + Constants.CommonOptionFileName + ".display";
 
             // データ抽出
             if (System.IO.File.Exists(strPath))
@@ -335,7 +335,7 @@ namespace VMSReport
             fileNameList.Clear();
 
             // 割付ファイルが存在する場合
-            strTempData = GetRootPath() + "\\" + Constants.IconOutputOrderFileName;
+            strTempData = GetRootPath() + Path.DirectorySeparatorChar + Constants.IconOutputOrderFileName;
             // The order file is optional; without it orderList is empty and the result keeps the
             // order in which ExtractFileList found the files.
             if (System.IO.File.Exists(strTempData))
@@ -515,8 +515,8 @@ namespace VMSReport
             // The key is a root-relative name from IconInfoList; the node file and its display
             // file are both built from it, and which of the three files exist selects the branch
             // below.
-            var iconFile = GetRootPath() + "\\" + iconKey + Constants.IconFileExtension;
-            var propertiesFile = GetRootPath() + "\\" + iconKey + Constants.IconDisplayFileExtension;
+            var iconFile = GetRootPath() + Path.DirectorySeparatorChar + iconKey + Constants.IconFileExtension;
+            var propertiesFile = GetRootPath() + Path.DirectorySeparatorChar + iconKey + Constants.IconDisplayFileExtension;
             // The backup path is the full node file name with BackupFileExtension appended, not
             // the key with another extension.
             var defaultsFile = iconFile + Constants.BackupFileExtension;

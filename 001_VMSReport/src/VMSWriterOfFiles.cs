@@ -1,7 +1,7 @@
 /*
  * Writes keyword-delimited text settings files under one root directory for COM or .NET callers.
  * The root path is set once through the constructor or SetRootPath, and every file path is then
- * built as root + "\\" + name. The common-option and output-order writers can pass through
+ * built as root + the directory separator + name. The common-option and output-order writers can pass through
  * Constants.BackupFileProcessor first, and the common-file overloads also store the file name in
  * Constants. Each value goes between a begin line and an end line made from
  * Constants.KeywordPrefix, a keyword and KeywordBegin or KeywordEnd. Failures come back as false
@@ -69,7 +69,7 @@ namespace VMSReport
 		{
 			try 
 			{
-				string tmpString = m_rootPath + "\\" + Constants.CommonOptionFileName;
+				string tmpString = m_rootPath + Path.DirectorySeparatorChar + Constants.CommonOptionFileName;
 				if (File.Exists(tmpString) ) 
 				{
 					File.Delete(tmpString);
@@ -78,7 +78,7 @@ namespace VMSReport
 				{
 					File.Delete(tmpString + Constants.BackupFileExtension);
 				}
-				tmpString = m_rootPath + "\\" + Constants.IconOutputOrderFileName;
+				tmpString = m_rootPath + Path.DirectorySeparatorChar + Constants.IconOutputOrderFileName;
 				if (File.Exists(tmpString) ) 
 				{
 					File.Delete(tmpString);
@@ -132,11 +132,11 @@ namespace VMSReport
 			{
 				// For example, a CommonOptionFileName of "common.txt" gives "common.txt.display"
 				// under the root.
-				tmpFileName = m_rootPath + "\\" + Constants.CommonOptionFileName + ".display";
+				tmpFileName = m_rootPath + Path.DirectorySeparatorChar + Constants.CommonOptionFileName + ".display";
 			}
 			else
 			{
-				tmpFileName = m_rootPath + "\\" + Constants.CommonOptionFileName;
+				tmpFileName = m_rootPath + Path.DirectorySeparatorChar + Constants.CommonOptionFileName;
 			}
 			// The backup step runs before the FileMode.Create open, which truncates any existing
 			// file.
@@ -192,7 +192,7 @@ namespace VMSReport
 
 			FileStream fileStream;
 			StreamWriter streamWriter;
-			string tmpFileName = m_rootPath + "\\" + pathNodeNameBase + Constants.IconFileExtension;
+			string tmpFileName = m_rootPath + Path.DirectorySeparatorChar + pathNodeNameBase + Constants.IconFileExtension;
 			// The caller's backupFlag is overridden, so BackupFileProcessor is always passed false
 			// for icon files.
 			backupFlag = false;
@@ -285,7 +285,7 @@ namespace VMSReport
 			StreamWriter streamWriter;
 			// No directory check or BackupFileProcessor call happens here; the base write above
 			// has already checked the root.
-			string tmpFileName = m_rootPath + "\\" + pathNodeNameBase + Constants.IconDisplayFileExtension;
+			string tmpFileName = m_rootPath + Path.DirectorySeparatorChar + pathNodeNameBase + Constants.IconDisplayFileExtension;
 
 			try 
 			{
@@ -357,7 +357,7 @@ namespace VMSReport
 		{
 			FileStream fileStream;
 			StreamWriter streamWriter;
-			string tmpFileName = m_rootPath + "\\" + Constants.IconOutputOrderFileName;
+			string tmpFileName = m_rootPath + Path.DirectorySeparatorChar + Constants.IconOutputOrderFileName;
 			Constants.BackupFileProcessor(tmpFileName, backupFlag);
 			try 
 			{

@@ -496,7 +496,7 @@ namespace VMSReport
 			this.m_originalProjectPath = "";
 			// Default location of the shared HTML files, next to the executing assembly;
 			// SetHTMLCommonFilesPath replaces it.
-			this.m_HTMLCommonFilesPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) +"\\"+ Constants.HTMLCommonFilesPath;
+			this.m_HTMLCommonFilesPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) +Path.DirectorySeparatorChar+ Constants.HTMLCommonFilesPath;
 			this.m_backupFlag = false;
 			this.m_testFlag = false;
 			this.m_systemRoot = "";
@@ -1383,7 +1383,7 @@ namespace VMSReport
 
 			// File remembering the last output folder; while m_systemTemp is still empty the path
 			// becomes "\vmsreport_lastoutput.txt" at the root of the current drive.
-			strThisExePath = m_systemTemp + @"\" + "vmsreport_lastoutput.txt";
+			strThisExePath = m_systemTemp + Path.DirectorySeparatorChar + "vmsreport_lastoutput.txt";
 
 			// Fallback start folder, used when the file is missing or unreadable or names a folder
 			// that no longer exists.
