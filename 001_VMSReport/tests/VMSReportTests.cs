@@ -1,5 +1,7 @@
 using System;
 using System.IO;
+using System.Linq;
+using System.Windows.Forms;
 using NUnit.Framework;
 using VMSReport;
 
@@ -87,6 +89,18 @@ public class VMSReportTests
 		using (frmReportingDetail detail = new frmReportingDetail(option, 0, 0))
 		{
 			Assert.IsFalse(detail.SetListItem("", ""));
+		}
+	}
+
+	[Test]
+	public void SaveToAMissingFolderIsRefused()
+	{
+		using (Timer timer = new Timer { Interval = 200 })
+		{
+			// Closes the error message box that the writer shows.
+			timer.Tick += (s, e) => { foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) f.Close(); };
+			timer.Start();
+			Assert.IsFalse(new VMSWriterOfFiles(Path.Combine(project, "missing")).OutputCommonOption("題", "説明", false));
 		}
 	}
 }
