@@ -8,6 +8,7 @@ namespace Infragistics.Win
     public enum GradientStyle { None, Vertical, Horizontal, BackwardDiagonal, Rectangular, VerticalBump }
     public enum BackHatchStyle { None, Vertical, Horizontal }
     public enum DefaultableBoolean { Default, True, False }
+    public enum HAlign { Default, Left, Center, Right }
 
     public class Appearance
     {
@@ -22,6 +23,7 @@ namespace Infragistics.Win
         public Color BorderColor { get; set; }
         public Color ForeColor { get; set; }
         public Alpha ThemedElementAlpha { get; set; }
+        public HAlign TextHAlign { get; set; }
     }
 }
 

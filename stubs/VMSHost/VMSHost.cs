@@ -70,12 +70,13 @@ namespace VMSHost
             return true;
         }
 
-        // Distinct values of a column, most frequent first, with their counts.
+        // Distinct values of a column, most frequent first, with their counts, and a closing entry
+        // (empty text, the row count) that is no value of the column and that callers skip.
         public void getColStringsAndCount(int idx, int colIdx, ref string[] result, ref int[] counts)
         {
             var groups = rows.GroupBy(r => r[colIdx]).OrderByDescending(g => g.Count()).ToList();
-            result = groups.Select(g => g.Key).ToArray();
-            counts = groups.Select(g => g.Count()).ToArray();
+            result = groups.Select(g => g.Key).Concat(new[] { "" }).ToArray();
+            counts = groups.Select(g => g.Count()).Concat(new[] { rows.Count }).ToArray();
         }
 
         // Minimum, 0.25 quantile, median, 0.75 quantile, maximum and mean of a numeric column.
@@ -153,12 +154,17 @@ namespace VMSHost
                 return 1;
             }
             Assembly plugin = Assembly.LoadFrom(args[0]);
+            AppDomain.CurrentDomain.AssemblyResolve += (s, e) =>
+            {
+                string file = Path.Combine(Path.GetDirectoryName(plugin.Location), new AssemblyName(e.Name).Name + ".dll");
+                return File.Exists(file) ? Assembly.LoadFrom(file) : null;
+            };
             string name = plugin.GetName().Name;
             Type startType = plugin.GetTypes().First(t => t.Name == "clsStart");
             dynamic start = Activator.CreateInstance(startType);
             VMSHost host = new VMSHost(name, args[1], args.Length > 2 ? args[2] : name + ".ifo");
             start.initSet(host);
-            start.loadObject(host);
+            startType.GetMethod("loadObject").Invoke(start, new object[] { host }); // a plug-in may take it ByRef
             start.show();
             bool cancel = start.paramFormCancelIsPushed();
             if (!cancel && !host.scriptRan) start.run();
