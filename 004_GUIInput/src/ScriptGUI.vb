@@ -84,7 +84,7 @@ Partial Public Class ScriptGUI
                 sr = New System.IO.StreamReader(inputFile, Encoding.GetEncoding("Shift-JIS"))
             Catch e As Exception
                 MsgBox(e.Message, MsgBoxStyle.Critical)
-                Exit Function
+                Return retError
             End Try
 
             'ウィンドウタイトル設定
@@ -189,7 +189,7 @@ Partial Public Class ScriptGUI
 
                 '作成されているタブであれば追加する
                 If Pages.ContainsKey(panel.tabTitle) Then
-                    tabItems.AddPanel(panel)
+                    CType(Pages(panel.tabTitle), TabItem).AddPanel(panel)
                 Else
                     '作成されていないタブだった時は新規作成
                     Dim addTab As New Infragistics.Win.UltraWinTabControl.UltraTab

@@ -21,12 +21,12 @@ Public Class ScriptGUITests
         File.Delete(paramFile & ".ans")
     End Sub
 
-    ' Runs the dialog, calling stepAction(dialog, n) on the n-th timer tick while the dialog is shown.
+    ' Runs the dialog, calling stepAction(dialog, n) on the n-th timer tick while a form (the dialog or a message box) is shown.
     Private Function RunDialog(ByVal stepAction As Action(Of ScriptGUI, Integer)) As Short
         Using gui As New ScriptGUI, timer As New Timer With {.Interval = 200}
             Dim n As Integer = 0
             AddHandler timer.Tick, Sub()
-                                       If Not gui.Visible Then Return
+                                       If Application.OpenForms.Count = 0 Then Return
                                        n += 1
                                        stepAction(gui, n - 1)
                                    End Sub
@@ -77,6 +77,26 @@ Public Class ScriptGUITests
         Assert.AreEqual("入力された数値が範囲外です", message)
         Assert.AreEqual(1, code)
         Assert.IsFalse(File.Exists(paramFile & ".ans"))
+    End Sub
+
+    <Test>
+    Public Sub MissingParameterFileReturnsError()
+        File.Delete(paramFile)
+        ' The open error's message box is the only form shown.
+        Assert.AreEqual(1, RunDialog(Sub(gui, n) Application.OpenForms(0).Close()))
+    End Sub
+
+    <Test>
+    Public Sub ItemsOfInterleavedTabLinesLandOnTheirOwnTabs()
+        File.WriteAllText(paramFile, "テスト" & vbCrLf & "a=甲, A, 文字列, a1" & vbCrLf & "b=乙, B, 文字列, b1" & vbCrLf & "c=甲, C, 文字列, c1" & vbCrLf, sjis)
+        Dim tabs As New List(Of String)
+        RunDialog(Sub(gui, n)
+                      For Each t As Infragistics.Win.UltraWinTabControl.UltraTab In gui.TabControl1.Tabs
+                          tabs.Add(t.Text & ":" & String.Join("|", TextBoxes(t.TabPage).Select(Function(b) b.Text).OrderBy(Function(s) s)))
+                      Next
+                      gui.CancelBt.PerformClick()
+                  End Sub)
+        Assert.AreEqual({"甲:a1|c1", "乙:b1"}, tabs)
     End Sub
 
     <Test>
