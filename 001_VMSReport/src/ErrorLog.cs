@@ -12,7 +12,7 @@ using System.Windows.Forms;
 
 namespace VMSReport
 {
-    class ErrorLog
+    public class ErrorLog
     {
         /// <summary>
         /// These fields are static, so every caller shares one buffer, file name and counter; the
@@ -26,7 +26,7 @@ namespace VMSReport
         public static void ErrorLogStart()
         {
             // Passing C: yields C:\vmsreporting_error_log.txt; the folder argument is joined with
-            // a backslash, so it is expected without a trailing one, which
+            // the directory separator, so it is expected without a trailing one, which
             // Constants.DeleteSlashMark can remove.
             ErrorLog.ErrorLogStart("C:");
         }
@@ -34,7 +34,7 @@ namespace VMSReport
         public static void ErrorLogStart(string filePath)
         {
             msgArray = new ArrayList();
-            fileName = filePath + @"\vmsreporting_error_log.txt";
+            fileName = filePath + Path.DirectorySeparatorChar + "vmsreporting_error_log.txt";
 
             if (File.Exists(fileName))
             {

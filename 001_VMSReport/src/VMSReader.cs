@@ -820,7 +820,7 @@ namespace VMSReport
                 // Node and display files without a backup: the title and base sections come from
                 // the node file, most display sections and the row count from the display file,
                 // and blnDefault is always false, so nothing falls back to a backup. This is the
-                // only branch that writes slots 3 and 13 and that can add entries to slot 10.
+                // only branch that can add entries to slot 10.
                 try
                 {
                     // デフォルトを読み込むファイルオープン
@@ -1153,7 +1153,7 @@ namespace VMSReport
             else if (!System.IO.File.Exists(defaultsFile) && System.IO.File.Exists(iconFile) && !System.IO.File.Exists(propertiesFile))
             {
                 // Node file only: every slot comes from the node file, nothing falls back to a
-                // backup, and slots 3 and 13 are not written.
+                // backup; the memo base (slot 3) is the node's own memo and slot 13 is "99999999".
                 try
                 {
                     // デフォルトを読み込むファイルオープン
@@ -1187,6 +1187,9 @@ namespace VMSReport
                     // 規則に従って構築
                     iconInfo[2] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
+                    // 説明欄のベースはアイコン自身の説明、最後に残した作業順位は何もない場合の99999999
+                    iconInfo[3] = iconInfo[2];
+                    iconInfo[13] = "99999999";
 
                     //"■設定項目一覧"から　アイコン情報ファイル から読み込み
                     resultData = "";

@@ -1346,6 +1346,7 @@ namespace VMSReport
 			// Swaps memo and memo base, so a second right double-click brings the first text back;
 			// a null in either cell becomes an empty string.
 			if( e.ColumnIndex==clnMemo.Index ){
+				gridIcon.EndEdit();
 				string strWork;
 				gridIcon[e.ColumnIndex, e.RowIndex].Selected = true;
 				try{

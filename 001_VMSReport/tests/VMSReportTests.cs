@@ -42,6 +42,17 @@ public class VMSReportTests
 	[Test]
 	public void SavedOptionsAreReadBack()
 	{
+		// OK in the form on the sample keeps each node file's own memo as the memo base.
+		using (frmReportingOption option = new frmReportingOption())
+		{
+			option.SetRootPath(project, project);
+			option.Show();
+			((Button)option.Controls.Find("btnOK", true)[0]).PerformClick();
+		}
+		string[] kept = new string[14];
+		Assert.IsTrue(new VMSReader(project).GetIconInfo("vdmNode02", ref kept));
+		Assert.AreEqual("店舗ごとに合計します。", kept[3]);
+
 		VMSWriterOfFiles writer = new VMSWriterOfFiles(project);
 		Assert.IsTrue(writer.OutputCommonOption("新しい題", "説明", false, true));
 		Assert.IsTrue(writer.OutputIconOption("vdmNode01", "読込", "メモ", "元メモ", "vdmNode01.script", "売上グラフ||$%^@+-%^$||sales.png",
