@@ -50,6 +50,27 @@ Public Class PartitioningTests
                          "others = sel ( not ( belong( table( ""gender"" ), pat1 ) and  table( ""age"" ) >= 35 ), table );"},
                         File.ReadAllLines(vms.lastScript, Encoding.GetEncoding("shift-jis")))
         Assert.AreEqual({"women", "others", Nothing}, vms.ioInfo(4))
+
+        ' A condition deleted before OK stays deleted on the next start.
+        vms = Host()
+        start = New clsStart
+        start.initSet(vms)
+        start.loadObject(vms)
+        Dim user As New Timer With {.Interval = 200}
+        AddHandler user.Tick, Sub()
+                                  Dim form = Application.OpenForms.OfType(Of frmMain).FirstOrDefault()
+                                  If form Is Nothing Then Return
+                                  user.Stop()
+                                  form.ultDataSource.Rows(0).GetChildRows(0).RemoveAt(1)
+                                  form.btnRun.PerformClick()
+                              End Sub
+        user.Start()
+        start.show()
+        user.Dispose()
+        Using form As New frmMain
+            form.loadObject(Host())
+            Assert.AreEqual(1, form.ultGrid.Rows(0).ChildBands(0).Rows.Count)
+        End Using
         CollectionAssert.IsEmpty(messages)
     End Sub
 

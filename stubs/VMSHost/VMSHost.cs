@@ -27,6 +27,9 @@ namespace VMSHost
         private readonly string[] colNames;
         private readonly List<string[]> rows = new List<string[]>();
         private readonly Dictionary<string, string> info = new Dictionary<string, string>();
+        // The first info message after the info file was read, or after a save was closed, starts
+        // a new set: the plug-ins write every key on each save, so one save replaces the one before.
+        private bool newInfoSet = true;
 
         public VMSHost(string captionName, string dataSheetCsv, string ifoFile)
         {
@@ -99,6 +102,8 @@ namespace VMSHost
 
         public void writeInfoMsg(string key, object value)
         {
+            if (newInfoSet) info.Clear();
+            newInfoSet = false;
             info[key] = Convert.ToString(value, CultureInfo.CurrentCulture);
             saveInfo();
         }
@@ -106,6 +111,7 @@ namespace VMSHost
         public void writeInfoMsgClose(int id, string[] scripts)
         {
             saveInfo();
+            newInfoSet = true;
             log.Add("writeInfoMsgClose " + id);
         }
 
