@@ -61,6 +61,9 @@ namespace prjRFMApp.Tests
             var host = Host();
             var form = new frmRFM();
             form.loadObject(host);
+            form.ComboBox2.Text = "顧客ID";
+            form.ComboBox7.Text = "購買額";
+            form.ComboBox6.Text = "購買日";
             form.Show();
             DataGridView grid = form.DataGridView1;
             grid.Enabled = true;
@@ -68,7 +71,9 @@ namespace prjRFMApp.Tests
             grid.CurrentCell = grid.Rows[0].Cells[1];
             grid.BeginEdit(true);
             grid.EditingControl.Text = "abc";
-            Assert.IsFalse(grid.EndEdit());
+            // OK runs nothing while the cell is refused.
+            Assert.IsFalse(form.run());
+            Assert.IsFalse(host.scriptRan);
             Assert.AreEqual("数値を入力して下さい.", grid.Rows[0].ErrorText);
             CollectionAssert.Contains(host.log, "RFM: セルに数値を入力して下さい");
             grid.CancelEdit();
