@@ -344,7 +344,10 @@ namespace prjRFMApp
 			tmp_valid = true;
 
 			// 編集中のセルを確定する。数値でないセルは CellValidating が拒否し、false を返す
-			tmp_valid = DataGridView1.EndEdit() && DataGridView2.EndEdit() && DataGridView3.EndEdit();
+			if (!(DataGridView1.EndEdit() && DataGridView2.EndEdit() && DataGridView3.EndEdit()))
+			{
+				tmp_valid = false;
+			}
 
 			return tmp_valid;
 		}
