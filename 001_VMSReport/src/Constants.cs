@@ -476,9 +476,8 @@ namespace VMSReport
                 catch
                 {
                     // An entry that is empty, made only of KeywordPrefix, or null makes Split or
-                    // splitString[0] throw, which ends the search with false without checking
-                    // later entries.
-                    return false;
+                    // splitString[0] throw; it is skipped and the later entries are checked.
+                    continue;
                 }
             }
             return false;

@@ -177,7 +177,7 @@ namespace VMSReport
             m_ReportTitleDisplay = "";
             m_ReportDetailDisplay = "";
 
-            System.IO.FileStream with1;
+            System.IO.FileStream with1 = null;
             System.IO.StreamReader oSId;
             string strPath;
             string strTemp = "";
@@ -191,9 +191,9 @@ namespace VMSReport
             {
                 try
                 {
-                    // FileMode.Open without a FileAccess argument opens for read and write, so a
-                    // read-only or locked file throws here and the catch returns false.
-                    with1 = new System.IO.FileStream(strPath, System.IO.FileMode.Open);
+                    // Opened for reading only, so a read-only file or one another program holds
+                    // open for reading can still be read.
+                    with1 = new System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 
                     // ExtractContentsByKeyword reads through the StreamReader, so each keyword
                     // search rewinds the stream and wraps it in a new reader; reusing the old
@@ -221,6 +221,7 @@ namespace VMSReport
                 {
                     // Returning here skips the display file and the fallbacks below, so the
                     // display strings stay empty even when the base title was already read.
+                    if (with1 != null) with1.Close();
                     return false;
                 }
             }
@@ -234,7 +235,7 @@ namespace VMSReport
             {
                 try
                 {
-                    with1 = new System.IO.FileStream(strPath, System.IO.FileMode.Open);
+                    with1 = new System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 
                     with1.Seek(0, System.IO.SeekOrigin.Begin);
                     oSId = new System.IO.StreamReader(with1, Constants.Enc);
@@ -255,6 +256,7 @@ namespace VMSReport
                 }
                 catch
                 {
+                    if (with1 != null) with1.Close();
                     return false;
                 }
             }
@@ -286,7 +288,7 @@ namespace VMSReport
             // two so listed names come first.
             int i;
             int jj;
-            FileStream fsV;
+            FileStream fsV = null;
             StreamReader strmV;
             string strTempData;
 
@@ -343,7 +345,7 @@ namespace VMSReport
                 //「割付設定」ファイルを開いて、割付情報配列に読み込む
                 try
                 {
-                    fsV = new System.IO.FileStream(strTempData, System.IO.FileMode.Open);
+                    fsV = new System.IO.FileStream(strTempData, System.IO.FileMode.Open, System.IO.FileAccess.Read);
                     strmV = new System.IO.StreamReader(fsV, Constants.Enc);
 
                     // Each line is trimmed and blank lines are skipped; only lines longer than two
@@ -379,6 +381,7 @@ namespace VMSReport
                 {
                     // A read failure returns before the merge, so IconInfoList stays the empty
                     // array set at the top.
+                    if (fsV != null) fsV.Close();
                     return false;
                 }
             }
@@ -403,10 +406,9 @@ namespace VMSReport
                 // 割付が先にある場合
                 for (i = 0; i < orderList.Length; ++i)
                 {
-                    // An order line that appears twice and matches a node takes a slot each time;
-                    // with every unlisted name also placed, jj can run past the array end, which
-                    // raises the exception handled below.
-                    if (Constants.IsIn(orderList[i], vdmList) == true)
+                    // An order line that appears twice takes a slot only the first time, so jj
+                    // cannot run past the array end.
+                    if (Constants.IsIn(orderList[i], vdmList) == true && Constants.IsIn(orderList[i], m_resultIconInfoList) == false)
                     {
                         m_resultIconInfoList[jj++] = orderList[i];
                     }
@@ -504,9 +506,9 @@ namespace VMSReport
             // display-file branch writes up to slot 13, so the array needs fourteen elements; slot
             // 0 is written before any check, so a null array throws instead of returning false.
             // Slots a branch does not write keep the caller's values.
-            FileStream iconReadStream;
-            FileStream propertiesReadStream;
-            FileStream defaultsReadStream;
+            FileStream iconReadStream = null;
+            FileStream propertiesReadStream = null;
+            FileStream defaultsReadStream = null;
 
             StreamReader iconReader;
             StreamReader propertiesReader;
@@ -543,8 +545,8 @@ namespace VMSReport
                 try
                 {
                     // デフォルトを読み込むファイルオープン
-                    iconReadStream = new System.IO.FileStream(iconFile, System.IO.FileMode.Open);
-                    defaultsReadStream = new System.IO.FileStream(defaultsFile, System.IO.FileMode.Open);
+                    iconReadStream = new System.IO.FileStream(iconFile, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+                    defaultsReadStream = new System.IO.FileStream(defaultsFile, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 
                     //"■標題"から　アイコン情報ファイルから読み込み
                     resultData = "";
@@ -810,6 +812,8 @@ namespace VMSReport
                 {
                     // Any I/O or extraction failure ends with false; slots written before the
                     // failure keep their new values.
+                    if (iconReadStream != null) iconReadStream.Close();
+                    if (defaultsReadStream != null) defaultsReadStream.Close();
                     return false;
                 }
             }
@@ -824,11 +828,11 @@ namespace VMSReport
                 try
                 {
                     // デフォルトを読み込むファイルオープン
-                    iconReadStream = new System.IO.FileStream(iconFile, System.IO.FileMode.Open);
+                    iconReadStream = new System.IO.FileStream(iconFile, System.IO.FileMode.Open, System.IO.FileAccess.Read);
                     iconReader = new System.IO.StreamReader(iconReadStream, Constants.Enc);
 
                     // 「表示・バックアップ継続情報」ファイルは、アイコン情報をもとにしている
-                    propertiesReadStream = new System.IO.FileStream(propertiesFile, System.IO.FileMode.Open);
+                    propertiesReadStream = new System.IO.FileStream(propertiesFile, System.IO.FileMode.Open, System.IO.FileAccess.Read);
                     propertiesReader = new System.IO.StreamReader(propertiesReadStream, Constants.Enc);
 
                     //"■標題"から　アイコン情報ファイルから読み込み
@@ -1136,6 +1140,8 @@ namespace VMSReport
                 }
                 catch
                 {
+                    if (iconReadStream != null) iconReadStream.Close();
+                    if (propertiesReadStream != null) propertiesReadStream.Close();
                     return false;
                 }
 
@@ -1157,7 +1163,7 @@ namespace VMSReport
                 try
                 {
                     // デフォルトを読み込むファイルオープン
-                    iconReadStream = new System.IO.FileStream(iconFile, System.IO.FileMode.Open);
+                    iconReadStream = new System.IO.FileStream(iconFile, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 
                     // ファイルを開いてデータ入力
                     iconReader = new System.IO.StreamReader(iconReadStream, Constants.Enc);
@@ -1178,6 +1184,7 @@ namespace VMSReport
                     // "■REPORT説明欄"から　アイコン情報ファイルから読み込み
                     resultData = "";
                     iconReadStream.Seek(0, System.IO.SeekOrigin.Begin);
+                    iconReader = new System.IO.StreamReader(iconReadStream, Constants.Enc);
                     blnGet = Constants.ExtractContentsByKeyword(Constants.IconMemo, ref resultData, iconReader);
 
                     // バックアップがない時は全部表示情報から
@@ -1396,6 +1403,7 @@ namespace VMSReport
                 }
                 catch
                 {
+                    if (iconReadStream != null) iconReadStream.Close();
                     return false;
                 }
 

@@ -190,7 +190,7 @@ namespace VMSReport
 				return false;
 			}
 
-			FileStream fileStream;
+			FileStream fileStream = null;
 			StreamWriter streamWriter;
 			string tmpFileName = m_rootPath + Path.DirectorySeparatorChar + pathNodeNameBase + Constants.IconFileExtension;
 			// The caller's backupFlag is overridden, so BackupFileProcessor is always passed false
@@ -257,6 +257,7 @@ namespace VMSReport
 			{
 				// Unlike the common and order writers, icon-file errors go to ErrorLog.
 				ErrorLog.WriteLine(e.Message);
+				if (fileStream != null) fileStream.Close();
 				return false;
 			}
 			return true;
@@ -281,7 +282,7 @@ namespace VMSReport
 				return false; 
 			}
 			
-			FileStream fileStream;
+			FileStream fileStream = null;
 			StreamWriter streamWriter;
 			// No directory check or BackupFileProcessor call happens here; the base write above
 			// has already checked the root.
@@ -344,6 +345,7 @@ namespace VMSReport
 			catch(Exception e) 
 			{
 				ErrorLog.WriteLine(e.Message);
+				if (fileStream != null) fileStream.Close();
 				return false;
 			}
 			return true;
@@ -355,7 +357,7 @@ namespace VMSReport
 		/// </summary>
 		public bool OutputIconOrder( string[] iconOrderInfo, bool backupFlag)
 		{
-			FileStream fileStream;
+			FileStream fileStream = null;
 			StreamWriter streamWriter;
 			string tmpFileName = m_rootPath + Path.DirectorySeparatorChar + Constants.IconOutputOrderFileName;
 			Constants.BackupFileProcessor(tmpFileName, backupFlag);
@@ -374,6 +376,7 @@ namespace VMSReport
 			catch(Exception e) 
 			{
 				Console.WriteLine(e.Message);
+				if (fileStream != null) fileStream.Close();
 				return false;
 			}
 			return true;

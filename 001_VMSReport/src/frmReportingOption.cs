@@ -925,14 +925,14 @@ namespace VMSReport
 				// Each list column is read together with its base column, which supplies the full
 				// set of entries for the popup.
 				if( e.ColumnIndex == clnGraphDisplay.Index ){
-					strBaceItem = gridIcon[clnGraphBase.Index, e.RowIndex].Value.ToString().Trim();
-					strListItem = gridIcon[clnGraphDisplay.Index, e.RowIndex].Value.ToString().Trim();
+					strBaceItem = Convert.ToString(gridIcon[clnGraphBase.Index, e.RowIndex].Value).Trim();
+					strListItem = Convert.ToString(gridIcon[clnGraphDisplay.Index, e.RowIndex].Value).Trim();
 				} else if( e.ColumnIndex == clnTableDisplay.Index ){
-					strBaceItem = gridIcon[clnTableBase.Index, e.RowIndex].Value.ToString().Trim();
-					strListItem = gridIcon[clnTableDisplay.Index, e.RowIndex].Value.ToString().Trim();
+					strBaceItem = Convert.ToString(gridIcon[clnTableBase.Index, e.RowIndex].Value).Trim();
+					strListItem = Convert.ToString(gridIcon[clnTableDisplay.Index, e.RowIndex].Value).Trim();
 				} else if( e.ColumnIndex == clnInputDataDisplay.Index ){
-					strBaceItem = gridIcon[clnInputDataBase.Index, e.RowIndex].Value.ToString().Trim();
-					strListItem = gridIcon[clnInputDataDisplay.Index, e.RowIndex].Value.ToString().Trim();
+					strBaceItem = Convert.ToString(gridIcon[clnInputDataBase.Index, e.RowIndex].Value).Trim();
+					strListItem = Convert.ToString(gridIcon[clnInputDataDisplay.Index, e.RowIndex].Value).Trim();
 				} else{
 					gridIcon[clnOptionDisplay.Index, e.RowIndex].Value = "";
 					return;
@@ -1119,7 +1119,7 @@ namespace VMSReport
 		{
 			// Reached from the grid and from the editing text box, which is hooked up for the
 			// limit column; it filters only when the current cell is in that column.
-			if( this.gridIcon.CurrentCell.OwningColumn.Index == this.clnMaxRows.Index ){
+			if( this.gridIcon.CurrentCell != null && this.gridIcon.CurrentCell.OwningColumn.Index == this.clnMaxRows.Index ){
 				// Backspace passes, and any other character outside '0' to '9' is dropped, so
 				// commas and minus signs cannot be typed.
 				if( e.KeyChar==8 ){
@@ -1321,8 +1321,8 @@ namespace VMSReport
 					return;
 				}
 
-				aPath = gridIcon[clnGraphBase.Index,e.RowIndex].Value.ToString().Trim();
-				strWorkDataPath = gridIcon[e.ColumnIndex,e.RowIndex].Value.ToString().Trim();
+				aPath = Convert.ToString(gridIcon[clnGraphBase.Index,e.RowIndex].Value).Trim();
+				strWorkDataPath = Convert.ToString(gridIcon[e.ColumnIndex,e.RowIndex].Value).Trim();
 
 				for( iKeyPressCount=0;iKeyPressCount<aDialog.FileNames.Length;iKeyPressCount++){
 
@@ -1520,7 +1520,7 @@ namespace VMSReport
 			// Only these two columns fill; a shift-click in another column leaves the anchor
 			// unchanged.
 			if( e.ColumnIndex == clnMaxRows.Index || e.ColumnIndex == clnOptionDisplay.Index){
-				strValue = gridIcon[e.ColumnIndex, iPos].Value.ToString();
+				strValue = Convert.ToString(gridIcon[e.ColumnIndex, iPos].Value);
 			} else {
 				return;
 			}

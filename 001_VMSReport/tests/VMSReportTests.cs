@@ -37,6 +37,18 @@ public class VMSReportTests
 		Assert.AreEqual("店舗別集計", info[1]);
 		Assert.AreEqual("店舗グラフ", info[5]);
 		Assert.AreEqual("×", info[4]);
+
+		// A memo section before the title, in a node file with no newline at its end.
+		File.WriteAllText(Path.Combine(project, "vdmNode03.reporting"), "||$%^@+-%^$||IconMemoBegin\nメモ\n||$%^@+-%^$||IconMemoEnd\n"
+			+ "||$%^@+-%^$||IconTitleBegin\n題\n||$%^@+-%^$||IconTitleEnd\n||$%^@+-%^$||IconGraphBaseBegin\n||$%^@+-%^$||IconGraphBaseEnd", Constants.Enc);
+		// Files another program holds open for reading are still read.
+		using (new FileStream(Path.Combine(project, "vdmNode03.reporting"), FileMode.Open, FileAccess.Read, FileShare.Read))
+		using (new FileStream(Path.Combine(project, "ReportCommonOption.reporting"), FileMode.Open, FileAccess.Read, FileShare.Read))
+		{
+			Assert.AreEqual("売上分析レポート", new VMSReader(project).ReportTitle);
+			Assert.IsTrue(reader.GetIconInfo("vdmNode03", ref info));
+			Assert.AreEqual("メモ", info[2]);
+		}
 	}
 
 	[Test]
@@ -100,6 +112,25 @@ public class VMSReportTests
 		using (frmReportingDetail detail = new frmReportingDetail(option, 0, 0))
 		{
 			Assert.IsFalse(detail.SetListItem("", ""));
+		}
+
+		// A node whose info cannot be read (a backup but no display file) leaves its cells empty.
+		File.Copy(Path.Combine(project, "vdmNode02.reporting"), Path.Combine(project, "vdmNode03.reporting"));
+		File.Copy(Path.Combine(project, "vdmNode02.reporting"), Path.Combine(project, "vdmNode03.reporting.backup"));
+		using (frmReportingOption option = new frmReportingOption())
+		using (Timer timer = new Timer { Interval = 200 })
+		{
+			option.SetRootPath(project, project);
+			option.Show();
+			DataGridView grid = (DataGridView)option.Controls.Find("gridIcon", true)[0];
+			int row = grid.Rows.Cast<DataGridViewRow>().First(r => "vdmNode03".Equals(r.Cells[0].Value)).Index;
+			int column = grid.Columns.Cast<DataGridViewColumn>().First(c => c.HeaderText == "グラフ").Index;
+			grid.CurrentCell = grid[column, row];
+			// Closes the message that nothing can be offered.
+			timer.Tick += (s, e) => { foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f != option).ToList()) f.Close(); };
+			timer.Start();
+			typeof(DataGridView).GetMethod("OnCellDoubleClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+				.Invoke(grid, new object[] { new DataGridViewCellEventArgs(column, row) });
 		}
 	}
 
