@@ -111,8 +111,8 @@ namespace DateProc
         }
 
         /// <summary>
-        /// Runs the whole conversion. retVal ends as 0, or 2 if any From or To date failed to
-        /// parse. Files open in the order result, FromTable, ToTable, Offset, and an open failure
+        /// Runs the whole conversion. retVal ends as 0, or 2 if any From or To date or any offset
+        /// failed to parse. Files open in the order result, FromTable, ToTable, Offset, and an open failure
         /// exits with 8, 3, 5 or 4 respectively.
         /// </summary>
         public void Output(ref int retVal)
@@ -335,12 +335,17 @@ namespace DateProc
                 /* オフセット計算 */
                 if (OffsetUnit.GetLength(0) > 0)
                 {
-                    // One offset per From row, applied to every requested unit; the line must hold
-                    // an integer or int.Parse throws.
+                    // One offset per From row, applied to every requested unit; a missing or
+                    // non-integer line gives placeholders and retVal 2, as a failed date does.
                     string str4 = fr3.ReadLine();
-                    int offset = int.Parse(str4);
+                    int offset;
+                    bool offsetExchanged = int.TryParse(str4, out offset);
+                    if (!offsetExchanged)
+                    {
+                        retVal = 2;
+                    }
 
-                    getOffsetUnitLine(ref line, fromExchanged, calcDate, fromDt, offset);
+                    getOffsetUnitLine(ref line, fromExchanged && offsetExchanged, calcDate, fromDt, offset);
                 }
 
                 // Removes the trailing comma from the row.

@@ -199,9 +199,12 @@ namespace DateProc
                     string line = reader.ReadLine();
 
                     // strs[1] is the text between the first '=' and any second one; a line without
-                    // '=' has no strs[1], and reaching a branch with it throws into the catch
-                    // below.
+                    // '=' has no strs[1] and is skipped.
                     string[] strs = line.Split('=');
+                    if (strs.Length < 2)
+                    {
+                        continue;
+                    }
 
                     // The key may appear anywhere in the line, value included, and the first
                     // branch whose key is found wins.
@@ -285,7 +288,7 @@ namespace DateProc
             }
             catch
             {
-                // Only a failure to open the file ends the process; an exception after opening
+                // Only a failure to open the file ends the process; a read error after opening
                 // just stops reading and keeps the values parsed so far.
                 if (reader == null)
                 {

@@ -79,6 +79,11 @@ namespace DateProc.Tests
                 "D.月数.Offset,D.時数.Offset",
                 "2026/02/01,2026/01/01 01:00:00",
                 "2026/01/26,2026/03/25 22:00:00" }, Result());
+
+            // An offset file shorter than the FromTable gives placeholders and exit code 2.
+            File.WriteAllText(Path.Combine(dir, "offset.csv"), "O\n1\n");
+            Assert.AreEqual(2, Run("Offset=offset.csv\nOffsetUnit=月数\n", out output));
+            CollectionAssert.AreEqual(new[] { "D.月数.Offset", "2026/02/01", "NA" }, Result());
         }
 
         [Test]
