@@ -209,7 +209,7 @@ Partial Public Class ScriptGUI
                 pageItem.initPage()
             Next
         Catch ex As Exception
-            MessageBox.Show(data(i), "スクリプト書式エラー", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
+            MessageBox.Show(If(i < dataLength, data(i), ex.Message), "スクリプト書式エラー", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
             ' Both fields are set to Abort and the dialog is never shown, so showScriptDialog
             ' returns 1.
             Me.DialogResult = Windows.Forms.DialogResult.Abort
@@ -238,7 +238,7 @@ Partial Public Class ScriptGUI
     '******************************************************************************
     Private Function GetLastValue(ByVal strData As String) As String
         Dim ErrorRet As String = strData
-        Dim sr As StreamReader
+        Dim sr As StreamReader = Nothing
         Dim sline As String
         Dim sArray() As String
 
@@ -307,6 +307,7 @@ Partial Public Class ScriptGUI
                 End If
             Loop
         Catch e As Exception
+            If sr IsNot Nothing Then sr.Close()
             Return strData
         End Try
 
@@ -382,8 +383,9 @@ Partial Public Class ScriptGUI
             sArray = sline.Split(delimiter, 3)
 
             'lastDataが空白ならそのまま返す
-            Dim lastData As String = sArray(2).Replace(",", "|").Trim & "|"
+            Dim lastData As String = sArray(2).Replace(",", "|").Trim
             If lastData.Length = 0 Then Return strData
+            lastData &= "|"
 
             sArray = strData.Split(delimiter)
             strRet = sArray(0).Trim

@@ -220,7 +220,7 @@ Friend Class TabNumberPanel
                     marginTop = marginTop + (cTextInput.Height + 5)
                 End If
                 cTextInput.setIndex(cnt)
-                cTextInput.eleBox.Text = SetMultiDefaultValue(defaultValue, mltDefaultValue, cnt)
+                cTextInput.eleBox.Text = defaultValue
                 cTextInput.eleBox.TextAlign = HorizontalAlignment.Right
                 cTextInput.Location = New Point(marginLeft, marginTop)
                 Me.Controls.Add(cTextInput)

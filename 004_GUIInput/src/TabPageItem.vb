@@ -66,6 +66,9 @@ Public Function GetLabelWidth(ByVal strLabelArray As String) As Integer
     labelFont = temp.Font
     g = temp.CreateGraphics
     intLabelWidth = GetLabelWidth(strLabelArray, labelFont, g)
+    g.Dispose()
+    labelFont.Dispose()
+    temp.Dispose()
 
     Return intLabelWidth
 End Function
