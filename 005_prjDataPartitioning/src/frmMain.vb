@@ -316,7 +316,7 @@ Public Class frmMain
                             ' Saved selections are matched by exact text against the distinct
                             ' values just rebuilt. A saved value that no longer occurs in the
                             ' column has no row to check, though it stays in 対象.
-                            arr = Split(condItemsStr, ",")
+                            arr = System.Text.RegularExpressions.Regex.Split(condItemsStr, "(?<!\\),")
 
                             For pi = 0 To myChildRows.Count - 1
                                 Try
@@ -326,7 +326,7 @@ Public Class frmMain
                                     ' trailing comma of a saved target list: "A,B," checks only
                                     ' "A" and "B".
                                     For putid = 0 To arr.Length - 2
-                                        If condValue = arr(putid) Then
+                                        If condValue = arr(putid).Replace("\,", ",") Then
                                             ultSonRow2.Item("選択") = True
 
                                             Exit For
@@ -1427,18 +1427,18 @@ Exit_Kadg_For1:
                     ' being checked.
                     If (i = e.Cell.Row.Index) And (cellSelected = False) Then
                         If ultChildBand.Rows.Item(i).Cells("選択").Value = False Then
-                            msgInfo = msgInfo & ultChildBand.Rows.Item(i).Cells("内容").Value.ToString & ","
+                            msgInfo = msgInfo & ultChildBand.Rows.Item(i).Cells("内容").Value.ToString.Replace(",", "\,") & ","
                         End If
                     Else
                         If ultChildBand.Rows.Item(i).Cells("選択").Value = True Then
-                            msgInfo = msgInfo & ultChildBand.Rows.Item(i).Cells("内容").Value.ToString & ","
+                            msgInfo = msgInfo & ultChildBand.Rows.Item(i).Cells("内容").Value.ToString.Replace(",", "\,") & ","
                         End If
                     End If
                 Next i
 
                 ' 対象 receives the checked values joined by commas, with a trailing comma, e.g.
-                ' "A,B,". GetScriptStatement4Condition and loadInfo both rely on that trailing
-                ' comma.
+                ' "A,B,"; a comma inside a value is written "\,". GetScriptStatement4Condition and
+                ' loadInfo both rely on that trailing comma.
                 e.Cell.Row.ParentRow.Cells("対象").Value = msgInfo
 
                 ' Re-activating keeps focus on the clicked checkbox after the parent row's 対象 was
@@ -1928,8 +1928,11 @@ Exit_Kadg_For1:
                 '文字属性：
                 condStr = "pat" & dataRowParent.Index + 1
 
-                strTmp = myValue.Split(","c)
-
+                strTmp = System.Text.RegularExpressions.Regex.Split(myValue, "(?<!\\),")
+                ' A comma inside a value was written "\," by ultGrid_CellChange.
+                For j = 0 To strTmp.Length - 1
+                    strTmp(j) = strTmp(j).Replace("\,", ",")
+                Next
 
                 strCondDef = """" & strTmp(0) & """"
                 strCond = ""

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Text
+Imports Infragistics.Win.UltraWinGrid
 Imports NUnit.Framework
 Imports prjDataPartitioning
 
@@ -76,27 +77,32 @@ Public Class PartitioningTests
 
     <Test>
     Public Sub ConditionsEnteredInGridAreSavedAndRestored()
+        File.WriteAllText(Path.Combine(dir, "data.csv"), "gender,age,ID" & vbLf & "F,34,1" & vbLf & """F,M"",51,2" & vbLf)
         Using form As New frmMain
             form.loadObject(Host())
-            ' The default group has one condition on the first column, whose values are M and F.
+            ' The default group has one condition on the first column, whose values are "F,M" and F.
             Dim group = form.ultGrid.Rows(0)
             group.Cells("結果名").Value = "men"
             Dim condition = group.ChildBands(0).Rows(0)
-            Dim male = condition.ChildBands(0).Rows.First(Function(r) CStr(r.Cells("内容").Value) = "M")
-            male.Cells("選択").Value = True
-            condition.Cells("対象").Value = "M,"
+            Dim both = condition.ChildBands(0).Rows.First(Function(r) CStr(r.Cells("内容").Value) = "F,M").Cells("選択")
+            ' Ticked as a click does: CellChange is raised before the value is stored.
+            Dim cellChange = CType(GetType(UltraGrid).GetField("CellChange", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form.ultGrid), EventHandler(Of CellEventArgs))
+            cellChange(form.ultGrid, New CellEventArgs(both))
+            both.Value = True
             Assert.IsTrue(form.makeInfo())
         End Using
+        Dim vms = Host()
         Using form As New frmMain
-            form.loadObject(Host())
+            form.loadObject(vms)
             Dim group = form.ultGrid.Rows(0)
             Assert.AreEqual(1, form.ultGrid.Rows.Count)
             Assert.AreEqual("men", group.Cells("結果名").Value)
             Dim condition = group.ChildBands(0).Rows(0)
             Assert.AreEqual("gender", condition.Cells("列名").Value)
-            Assert.AreEqual("M,", condition.Cells("対象").Value)
-            Assert.AreEqual({"F:False", "M:True"}, condition.ChildBands(0).Rows.Select(Function(r) r.Cells("内容").Value & ":" & r.Cells("選択").Value).OrderBy(Function(s) s).ToArray())
+            Assert.AreEqual({"F,M:True", "F:False"}, condition.ChildBands(0).Rows.Select(Function(r) r.Cells("内容").Value & ":" & r.Cells("選択").Value).OrderBy(Function(s) s).ToArray())
+            Assert.IsTrue(form.run())
         End Using
+        Assert.AreEqual("pat1 = { ""F,M"" };", File.ReadAllLines(vms.lastScript, Encoding.GetEncoding("shift-jis"))(0))
         CollectionAssert.IsEmpty(messages)
     End Sub
 

@@ -1,7 +1,8 @@
 /*
  * Stand-in for the VMS host program that loads the plug-ins (005_prjDataPartitioning,
  * 006_prjRFMApp); the host itself is not rebuilt. It serves only the members the plug-ins call:
- * the data sheet is read from a CSV file (header line, comma-separated), info messages are kept
+ * the data sheet is read from a CSV file (header line, comma-separated, a field in double quotes
+ * may hold commas and doubled quotes), info messages are kept
  * as "key<TAB>value" lines in the info file, temp files lie under the system temp folder, and
  * runScript/runMyScript evaluate nothing: they copy the script to lastScript and log the call.
  */
@@ -11,6 +12,7 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Text.RegularExpressions;
 
 namespace VMSHost
 {
@@ -38,14 +40,20 @@ namespace VMSHost
             m_ifoFile = Path.GetFullPath(ifoFile);
             lastScript = Path.ChangeExtension(m_ifoFile, ".script.txt");
             string[] lines = File.ReadAllLines(dataFile).Where(l => l.Trim() != "").ToArray();
-            colNames = lines[0].Split(',').Select(s => s.Trim()).ToArray();
-            foreach (string line in lines.Skip(1)) rows.Add(line.Split(',').Select(s => s.Trim()).ToArray());
+            colNames = Fields(lines[0]);
+            foreach (string line in lines.Skip(1)) rows.Add(Fields(line));
             if (File.Exists(m_ifoFile))
                 foreach (string line in File.ReadAllLines(m_ifoFile))
                 {
                     string[] kv = line.Split(new[] { '\t' }, 2);
                     if (kv.Length == 2) info[kv[0]] = kv[1].Replace("\\n", "\n").Replace("\\\\", "\\");
                 }
+        }
+
+        private static string[] Fields(string line)
+        {
+            return Regex.Matches(line + ",", "\\s*(\"(?:[^\"]|\"\")*\"|[^,]*),").Cast<Match>().Select(m => m.Groups[1].Value.Trim())
+                .Select(f => f.StartsWith("\"") ? f.Substring(1, f.Length - 2).Replace("\"\"", "\"") : f).ToArray();
         }
 
         public void printMsgToVMS(string msg) { Console.WriteLine(msg); log.Add(msg); }
