@@ -41,8 +41,8 @@ namespace FilePermission
                 AuthorizationRuleCollection collection = fs.GetAccessRules(true, true, typeof(System.Security.Principal.NTAccount));
 
                 // The result is true only if at least one rule names this account and every such
-                // rule is exactly FullControl. The first rule with any other rights, such as
-                // Modify, sets false and stops the loop. No matching rule leaves false.
+                // rule allows exactly FullControl. The first rule with any other rights, such as
+                // Modify, or a Deny rule sets false and stops the loop. No matching rule leaves false.
                 foreach (FileSystemAccessRule ace in collection)
                 {
                     string domainUer = ace.IdentityReference.Value;
@@ -60,7 +60,7 @@ namespace FilePermission
 
                         FileSystemRights rights = ace.FileSystemRights;
 
-                        if (rights == System.Security.AccessControl.FileSystemRights.FullControl)
+                        if (ace.AccessControlType == AccessControlType.Allow && rights == System.Security.AccessControl.FileSystemRights.FullControl)
                         {
                             Writable = true;
                         }
