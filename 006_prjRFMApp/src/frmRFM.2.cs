@@ -306,6 +306,7 @@ namespace prjRFMApp
 				fmtStrA = f.formatStr;
 				Label11.Text = "（日付形式＝" + Strings.Trim(fmtStrA) + "）";
 			}
+			f.Dispose();
 		}
 
 		private void Button1_Click(object sender, System.EventArgs e)

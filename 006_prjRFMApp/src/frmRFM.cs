@@ -42,6 +42,7 @@ namespace prjRFMApp
 			// 購買額
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -54,6 +55,7 @@ namespace prjRFMApp
 			// 購買日
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -66,6 +68,7 @@ namespace prjRFMApp
 			// 購買日フォーマット
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -78,6 +81,7 @@ namespace prjRFMApp
 			// 終了日
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -101,6 +105,7 @@ namespace prjRFMApp
 			// 開始日
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -130,6 +135,7 @@ namespace prjRFMApp
 			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -146,6 +152,7 @@ namespace prjRFMApp
 			// 分割数（Ｒ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -158,6 +165,7 @@ namespace prjRFMApp
 			// 出力件数（Ｒ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -170,6 +178,7 @@ namespace prjRFMApp
 			// 分割方法１の指定（Ｒ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -191,6 +200,7 @@ namespace prjRFMApp
 				// 固定分割点
 				if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 				{
+					isLoadingInfo = false;
 					tmp_isLoadInfo = false;
 					return tmp_isLoadInfo;
 				}
@@ -208,6 +218,7 @@ namespace prjRFMApp
 			// 分割数（Ｆ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -220,6 +231,7 @@ namespace prjRFMApp
 			// 分割方法１の指定（Ｆ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -241,6 +253,7 @@ namespace prjRFMApp
 				// 固定分割点
 				if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 				{
+					isLoadingInfo = false;
 					tmp_isLoadInfo = false;
 					return tmp_isLoadInfo;
 				}
@@ -258,6 +271,7 @@ namespace prjRFMApp
 			// 分割数（Ｍ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -270,6 +284,7 @@ namespace prjRFMApp
 			// 分割方法１の指定（Ｍ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
@@ -291,6 +306,7 @@ namespace prjRFMApp
 				// 固定分割点
 				if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 				{
+					isLoadingInfo = false;
 					tmp_isLoadInfo = false;
 					return tmp_isLoadInfo;
 				}
@@ -308,6 +324,7 @@ namespace prjRFMApp
 			// 結果列名の拡張子
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
+				isLoadingInfo = false;
 				tmp_isLoadInfo = false;
 				return tmp_isLoadInfo;
 			}
