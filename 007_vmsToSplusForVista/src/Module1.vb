@@ -63,7 +63,10 @@ Module Module1
 
         ' PostMessage queues the close and returns without waiting for it.
         esc = PostMessage(hWindow, WM_CLOSE, 1, 1)
-        wsr = WaitForSingleObject(hWindow, INFINITE)
+        ' A window handle cannot be waited on, so the wait lasts while the window still exists.
+        Do While IsWindow(hWindow) <> 0
+            System.Threading.Thread.Sleep(100)
+        Loop
 
 
     End Sub
