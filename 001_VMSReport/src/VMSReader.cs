@@ -408,7 +408,7 @@ namespace VMSReport
                 {
                     // An order line that appears twice takes a slot only the first time, so jj
                     // cannot run past the array end.
-                    if (Constants.IsIn(orderList[i], vdmList) == true && Constants.IsIn(orderList[i], m_resultIconInfoList) == false)
+                    if (Constants.IsIn(orderList[i], vdmList) == true && Array.IndexOf(m_resultIconInfoList, orderList[i], 0, jj) < 0)
                     {
                         m_resultIconInfoList[jj++] = orderList[i];
                     }

@@ -77,6 +77,14 @@ Module Common
 		End Try
 	End Function
 
+	''' <summary>
+	''' Splits a 対象 list at the commas that ultGrid_CellChange writes between values and turns
+	''' each "\," inside a value back into a comma: "A\,B,C," gives "A,B", "C" and "".
+	''' </summary>
+	Public Function SplitTargetList(ByVal list As String) As String()
+		Return Array.ConvertAll(System.Text.RegularExpressions.Regex.Split(list, "(?<!\\),"), Function(s) s.Replace("\,", ","))
+	End Function
+
 	Public Function IsGoodFileName(ByVal strFileName As String) As Boolean
 		'目的	:ファイル名として使える文字列かどうか判定する
 		'入力	:strFileName : 対象の文字列

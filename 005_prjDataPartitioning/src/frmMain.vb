@@ -316,7 +316,7 @@ Public Class frmMain
                             ' Saved selections are matched by exact text against the distinct
                             ' values just rebuilt. A saved value that no longer occurs in the
                             ' column has no row to check, though it stays in 対象.
-                            arr = System.Text.RegularExpressions.Regex.Split(condItemsStr, "(?<!\\),")
+                            arr = Common.SplitTargetList(condItemsStr)
 
                             For pi = 0 To myChildRows.Count - 1
                                 Try
@@ -326,7 +326,7 @@ Public Class frmMain
                                     ' trailing comma of a saved target list: "A,B," checks only
                                     ' "A" and "B".
                                     For putid = 0 To arr.Length - 2
-                                        If condValue = arr(putid).Replace("\,", ",") Then
+                                        If condValue = arr(putid) Then
                                             ultSonRow2.Item("選択") = True
 
                                             Exit For
@@ -1928,11 +1928,8 @@ Exit_Kadg_For1:
                 '文字属性：
                 condStr = "pat" & dataRowParent.Index + 1
 
-                strTmp = System.Text.RegularExpressions.Regex.Split(myValue, "(?<!\\),")
-                ' A comma inside a value was written "\," by ultGrid_CellChange.
-                For j = 0 To strTmp.Length - 1
-                    strTmp(j) = strTmp(j).Replace("\,", ",")
-                Next
+                strTmp = Common.SplitTargetList(myValue)
+
 
                 strCondDef = """" & strTmp(0) & """"
                 strCond = ""
