@@ -535,7 +535,7 @@ namespace VMSReport
             }
             return false;
         }
-        public static string RuleDefaultBackup(bool hasDefault, bool hasBackup, string defaultContentsStrig, string backupContentsStrig)
+        public static string RuleDefaultBackup(bool hasDefault, bool hasBackup, string defaultContentsString, string backupContentsString)
         {
             // Backup text wins only when a default also exists; a default alone gives the default
             // text, and a backup without a default gives "", the same as neither.
@@ -543,13 +543,13 @@ namespace VMSReport
             {
                 if (hasBackup)
                 {
-                    return backupContentsStrig;
+                    return backupContentsString;
                 }
             }
 
             if (hasDefault && !hasBackup)
             {
-                return defaultContentsStrig;
+                return defaultContentsString;
             }
 
             if (!hasDefault && !hasBackup)

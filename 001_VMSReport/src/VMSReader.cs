@@ -177,8 +177,8 @@ namespace VMSReport
             m_ReportTitleDisplay = "";
             m_ReportDetailDisplay = "";
 
-            System.IO.FileStream with1 = null;
-            System.IO.StreamReader oSId;
+            System.IO.FileStream commonStream = null;
+            System.IO.StreamReader commonReader;
             string strPath;
             string strTemp = "";
 
@@ -193,35 +193,35 @@ namespace VMSReport
                 {
                     // Opened for reading only, so a read-only file or one another program holds
                     // open for reading can still be read.
-                    with1 = new System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+                    commonStream = new System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 
                     // ExtractContentsByKeyword reads through the StreamReader, so each keyword
                     // search rewinds the stream and wraps it in a new reader; reusing the old
                     // reader after Seek could return text still held in its buffer instead of the
                     // file start.
-                    with1.Seek(0, System.IO.SeekOrigin.Begin);
-                    oSId = new System.IO.StreamReader(with1, Constants.Enc);
-                    if (Constants.ExtractContentsByKeyword(Constants.ReportTitle, ref strTemp, oSId) == true)
+                    commonStream.Seek(0, System.IO.SeekOrigin.Begin);
+                    commonReader = new System.IO.StreamReader(commonStream, Constants.Enc);
+                    if (Constants.ExtractContentsByKeyword(Constants.ReportTitle, ref strTemp, commonReader) == true)
                     {
                         m_ReportTitle = strTemp;
                     }
 
-                    with1.Seek(0, System.IO.SeekOrigin.Begin);
-                    oSId = new System.IO.StreamReader(with1, Constants.Enc);
-                    if (Constants.ExtractContentsByKeyword(Constants.ReportDetail, ref strTemp, oSId) == true)
+                    commonStream.Seek(0, System.IO.SeekOrigin.Begin);
+                    commonReader = new System.IO.StreamReader(commonStream, Constants.Enc);
+                    if (Constants.ExtractContentsByKeyword(Constants.ReportDetail, ref strTemp, commonReader) == true)
                     {
                         m_ReportDetail = strTemp;
                     }
                     // Closing the reader also closes the FileStream under it, so the second Close
                     // has nothing left to do.
-                    oSId.Close();
-                    with1.Close();
+                    commonReader.Close();
+                    commonStream.Close();
                 }
                 catch
                 {
                     // Returning here skips the display file and the fallbacks below, so the
                     // display strings stay empty even when the base title was already read.
-                    if (with1 != null) with1.Close();
+                    if (commonStream != null) commonStream.Close();
                     return false;
                 }
             }
@@ -235,28 +235,28 @@ namespace VMSReport
             {
                 try
                 {
-                    with1 = new System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+                    commonStream = new System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 
-                    with1.Seek(0, System.IO.SeekOrigin.Begin);
-                    oSId = new System.IO.StreamReader(with1, Constants.Enc);
-                    if (Constants.ExtractContentsByKeyword(Constants.ReportTitle, ref strTemp, oSId) == true)
+                    commonStream.Seek(0, System.IO.SeekOrigin.Begin);
+                    commonReader = new System.IO.StreamReader(commonStream, Constants.Enc);
+                    if (Constants.ExtractContentsByKeyword(Constants.ReportTitle, ref strTemp, commonReader) == true)
                     {
                         m_ReportTitleDisplay = strTemp;
                     }
 
-                    with1.Seek(0, System.IO.SeekOrigin.Begin);
-                    oSId = new System.IO.StreamReader(with1, Constants.Enc);
-                    if (Constants.ExtractContentsByKeyword(Constants.ReportDetail, ref strTemp, oSId) == true)
+                    commonStream.Seek(0, System.IO.SeekOrigin.Begin);
+                    commonReader = new System.IO.StreamReader(commonStream, Constants.Enc);
+                    if (Constants.ExtractContentsByKeyword(Constants.ReportDetail, ref strTemp, commonReader) == true)
                     {
                         m_ReportDetailDisplay = strTemp;
                     }
 
-                    oSId.Close();
-                    with1.Close();
+                    commonReader.Close();
+                    commonStream.Close();
                 }
                 catch
                 {
-                    if (with1 != null) with1.Close();
+                    if (commonStream != null) commonStream.Close();
                     return false;
                 }
             }
@@ -287,9 +287,9 @@ namespace VMSReport
             // into vdmList, then read the optional output-order file into orderList and merge the
             // two so listed names come first.
             int i;
-            int jj;
-            FileStream fsV = null;
-            StreamReader strmV;
+            int nextSlot;
+            FileStream orderStream = null;
+            StreamReader orderReader;
             string strTempData;
 
             var vdmList = new string[0];
@@ -345,15 +345,15 @@ namespace VMSReport
                 //「割付設定」ファイルを開いて、割付情報配列に読み込む
                 try
                 {
-                    fsV = new System.IO.FileStream(strTempData, System.IO.FileMode.Open, System.IO.FileAccess.Read);
-                    strmV = new System.IO.StreamReader(fsV, Constants.Enc);
+                    orderStream = new System.IO.FileStream(strTempData, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+                    orderReader = new System.IO.StreamReader(orderStream, Constants.Enc);
 
                     // Each line is trimmed and blank lines are skipped; only lines longer than two
                     // characters are checked for a leading "//", so a line of exactly "//" is kept
                     // as a name.
-                    while (!(strmV.EndOfStream))
+                    while (!(orderReader.EndOfStream))
                     {
-                        strTempData = strmV.ReadLine();
+                        strTempData = orderReader.ReadLine();
                         strTempData = strTempData.Trim();
 
                         if (strTempData.Trim() == "")
@@ -371,17 +371,17 @@ namespace VMSReport
 
                         // Order lines are kept even when no node file has that name; the merge
                         // below drops them.
-                        fileNameList.Add(strTempData.Clone());
+                        fileNameList.Add(strTempData);
                     }
 
-                    strmV.Close();
-                    fsV.Close();
+                    orderReader.Close();
+                    orderStream.Close();
                 }
                 catch
                 {
                     // A read failure returns before the merge, so IconInfoList stays the empty
                     // array set at the top.
-                    if (fsV != null) fsV.Close();
+                    if (orderStream != null) orderStream.Close();
                     return false;
                 }
             }
@@ -397,20 +397,20 @@ namespace VMSReport
             {
                 // アイコン情報一覧用にセット
                 m_resultIconInfoList = new string[vdmList.Length];
-                // jj is the next free slot. Example, assuming Constants.IsIn matches equal names:
+                // nextSlot is the next free slot. Example, assuming Constants.IsIn matches equal names:
                 // files vdmNodeA, vdmNodeB, vdmNodeC and order lines vdmNodeC, vdmNodeX, vdmNodeA
                 // give vdmNodeC, vdmNodeA, vdmNodeB; listed names that exist come first in
                 // order-file order, vdmNodeX is dropped, and unlisted files follow.
-                jj = 0;
+                nextSlot = 0;
 
                 // 割付が先にある場合
                 for (i = 0; i < orderList.Length; ++i)
                 {
-                    // An order line that appears twice takes a slot only the first time, so jj
+                    // An order line that appears twice takes a slot only the first time, so nextSlot
                     // cannot run past the array end.
-                    if (Constants.IsIn(orderList[i], vdmList) == true && Array.IndexOf(m_resultIconInfoList, orderList[i], 0, jj) < 0)
+                    if (Constants.IsIn(orderList[i], vdmList) == true && Array.IndexOf(m_resultIconInfoList, orderList[i], 0, nextSlot) < 0)
                     {
-                        m_resultIconInfoList[jj++] = orderList[i];
+                        m_resultIconInfoList[nextSlot++] = orderList[i];
                     }
                 }
 
@@ -421,7 +421,7 @@ namespace VMSReport
                     // found them.
                     if (Constants.IsIn(vdmList[i], orderList) == false)
                     {
-                        m_resultIconInfoList[jj++] = vdmList[i];
+                        m_resultIconInfoList[nextSlot++] = vdmList[i];
                     }
                 }
             }
@@ -450,13 +450,13 @@ namespace VMSReport
             {
                 try
                 {
-                    string trimedData;
+                    string trimmedData;
                     // A file path must be longer than the root path plus its separator; otherwise
                     // the whole listing stops with false.
                     if (file.Length >= m_rootPath.Length + 1)
                     {
                         // 先頭の「指定フォルダ」部分を覗く
-                        trimedData = file.Substring(m_rootPath.Length + 1);
+                        trimmedData = file.Substring(m_rootPath.Length + 1);
                     }
                     else
                     {
@@ -466,12 +466,12 @@ namespace VMSReport
                     // Files whose relative name contains the common option or order file name are
                     // skipped even when they match the node pattern; this is a substring test on
                     // the whole relative path, folder included.
-                    if (!trimedData.Contains(Constants.CommonOptionFileName) &&
-                        !trimedData.Contains(Constants.IconOutputOrderFileName))
+                    if (!trimmedData.Contains(Constants.CommonOptionFileName) &&
+                        !trimmedData.Contains(Constants.IconOutputOrderFileName))
                     {
                         // The extension is cut by its length, so appending IconFileExtension to
                         // the stored name rebuilds the file name that GetIconInfo opens.
-                        list.Add(trimedData.Substring(0, trimedData.Length - Constants.IconFileExtension.Length));
+                        list.Add(trimmedData.Substring(0, trimmedData.Length - Constants.IconFileExtension.Length));
                     }
                 }
                 catch
@@ -533,7 +533,7 @@ namespace VMSReport
             bool blnDefault;
 
             // アイコンキーをセットする
-            iconInfo[0] = iconKey;
+            iconInfo[(int)VMSColumn.Key] = iconKey;
 
             // いずれもアイコンファイルがある場合
             if (System.IO.File.Exists(iconFile) && System.IO.File.Exists(propertiesFile) && System.IO.File.Exists(defaultsFile))
@@ -564,7 +564,7 @@ namespace VMSReport
                     blnDefault = Constants.ExtractContentsByKeyword(Constants.IconTitle, ref resultDefault, defaultsReader);
 
                     // 規則に従って構築
-                    iconInfo[1] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.Name] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
 
                     // "■REPORT説明欄"から　アイコン情報ファイルから読み込み
@@ -580,7 +580,7 @@ namespace VMSReport
                     blnDefault = Constants.ExtractContentsByKeyword(Constants.IconMemo, ref resultDefault, defaultsReader);
 
                     // 規則に従って構築
-                    iconInfo[2] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.Memo] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     //"■設定項目一覧"から　アイコン情報ファイル から読み込み
                     resultData = "";
@@ -595,12 +595,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[9] = resultData;
+                        iconInfo[(int)VMSColumn.OptionBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[9] = "";
+                        iconInfo[(int)VMSColumn.OptionBase] = "";
                     }
 
                     // "■設定項目一覧"から　基本処理情報のファイルから読み込み
@@ -619,7 +619,7 @@ namespace VMSReport
                     resultData = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     // 設定機能推移図の内容自体が空の場合は、表示情報も空
-                    if (iconInfo[9].Trim() == "")
+                    if (iconInfo[(int)VMSColumn.OptionBase].Trim() == "")
                     {
                         // An empty base option section forces the display slot to "×", whatever
                         // display text was merged above.
@@ -628,7 +628,7 @@ namespace VMSReport
 
                     // Slot 4 is not filtered against slot 9, unlike slots 5 to 7 against their
                     // base sections.
-                    iconInfo[4] = resultData;
+                    iconInfo[(int)VMSColumn.OptionDisplay] = resultData;
 
 
                     //"■処理機能系統図"から　基本情報のファイルから読み込み
@@ -641,12 +641,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[10] = resultData;
+                        iconInfo[(int)VMSColumn.GraphBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[10] = "";
+                        iconInfo[(int)VMSColumn.GraphBase] = "";
                     }
 
                     // "■処理機能系統図"から　基本情報のファイルから読み込み
@@ -669,7 +669,7 @@ namespace VMSReport
                     // Slot 10 must be filled before this point, because the merged display lines
                     // are kept only when Constants.IsIn finds them among its lines. Kept lines are
                     // joined with "\n" and trimmed, so the slot has no trailing newline.
-                    resultDefault = iconInfo[10];
+                    resultDefault = iconInfo[(int)VMSColumn.GraphBase];
                     confList = resultDefault.Split('\n');
                     resultData = "";
 
@@ -681,7 +681,7 @@ namespace VMSReport
                         }
                     }
 
-                    iconInfo[5] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.GraphDisplay] = resultData.Trim();
 
 
                     //"■情報出力一覧表"から　基本情報のファイルから読み込み
@@ -694,12 +694,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[11] = resultData;
+                        iconInfo[(int)VMSColumn.TableBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[11] = "";
+                        iconInfo[(int)VMSColumn.TableBase] = "";
                     }
 
                     // "■情報出力一覧表"から　基本情報のファイルから読み込み
@@ -720,7 +720,7 @@ namespace VMSReport
                     // 系統図の内容で、関係ファイルがないものは除く
                     lines = resultData.Split('\n');
                     // Same filter for the output-table section, against slot 11.
-                    resultDefault = iconInfo[11];
+                    resultDefault = iconInfo[(int)VMSColumn.TableBase];
                     confList = resultDefault.Split('\n');
                     resultData = "";
 
@@ -732,7 +732,7 @@ namespace VMSReport
                         }
                     }
 
-                    iconInfo[6] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.TableDisplay] = resultData.Trim();
 
 
                     //"■情報受入一覧表"から　基本情報のファイルから読み込み
@@ -745,12 +745,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[12] = resultData;
+                        iconInfo[(int)VMSColumn.InputDataBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[12] = "";
+                        iconInfo[(int)VMSColumn.InputDataBase] = "";
                     }
 
                     // "■情報受入一覧表"から　基本情報のファイルから読み込み
@@ -771,7 +771,7 @@ namespace VMSReport
                     // 系統図の内容で、関係ファイルがないものは除く
                     lines = resultData.Split('\n');
                     // Same filter for the input-data section, against slot 12.
-                    resultDefault = iconInfo[12];
+                    resultDefault = iconInfo[(int)VMSColumn.InputDataBase];
                     confList = resultDefault.Split('\n');
                     resultData = "";
 
@@ -783,7 +783,7 @@ namespace VMSReport
                         }
                     }
 
-                    iconInfo[7] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.InputDataDisplay] = resultData.Trim();
 
 
                     // "■処理内容件数"から　アイコン情報ファイルから読み込み
@@ -800,7 +800,7 @@ namespace VMSReport
                     blnDefault = Constants.ExtractContentsByKeyword(Constants.IconDataMaxRows, ref resultDefault, defaultsReader);
 
                     // 規則に従って構築
-                    iconInfo[8] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.MaxRows] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     // ファイルとストリームを閉じる
                     iconReadStream.Close();
@@ -847,7 +847,7 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[1] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.Name] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
 
                     // "■REPORT説明欄"から　表示情報ファイルから読み込み
@@ -863,7 +863,7 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[2] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.Memo] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
 
                     // "■REPORT説明欄"から　アイコン情報ファイルから読み込み
@@ -877,7 +877,7 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[3] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.MemoBase] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
 
                     //"■設定項目一覧"から　アイコン情報ファイル から読み込み
@@ -890,12 +890,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[9] = resultData;
+                        iconInfo[(int)VMSColumn.OptionBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[9] = "";
+                        iconInfo[(int)VMSColumn.OptionBase] = "";
                     }
 
 
@@ -917,12 +917,12 @@ namespace VMSReport
                     resultData = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     // 設定機能推移図の内容自体が空の場合は、表示情報も空
-                    if (iconInfo[9].Trim() == "")
+                    if (iconInfo[(int)VMSColumn.OptionBase].Trim() == "")
                     {
                         resultData = "×";
                     }
 
-                    iconInfo[4] = resultData;
+                    iconInfo[(int)VMSColumn.OptionDisplay] = resultData;
 
 
                     //"■処理機能系統図"から　基本情報のファイルから読み込み
@@ -935,12 +935,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[10] = resultData;
+                        iconInfo[(int)VMSColumn.GraphBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[10] = "";
+                        iconInfo[(int)VMSColumn.GraphBase] = "";
                     }
 
                     // "■処理機能系統図"から　基本情報のファイルから読み込み
@@ -960,7 +960,7 @@ namespace VMSReport
                     lines = resultData.Split('\n');
 
                     // 基本情報
-                    resultDefault = iconInfo[10];
+                    resultDefault = iconInfo[(int)VMSColumn.GraphBase];
                     // The loop below both filters against slot 10 and appends to it, so slot 10
                     // must already hold the node file's base graph section.
                     confList = resultDefault.Split('\n');
@@ -982,22 +982,22 @@ namespace VMSReport
                             resultData = resultData + lines[i] + "\n";
 
                             // 基本情報側にも追加
-                            if (iconInfo[10].Trim() != "")
+                            if (iconInfo[(int)VMSColumn.GraphBase].Trim() != "")
                             {
                                 // A newline is added only when slot 10 already has text, so an
                                 // entry added to an empty section gets no leading blank line.
-                                iconInfo[10] = iconInfo[10] + "\n";
+                                iconInfo[(int)VMSColumn.GraphBase] = iconInfo[(int)VMSColumn.GraphBase] + "\n";
                             }
 
                             // The base entry is the path, KeywordPrefix, then the path again, the
                             // two-part form CorrectRelationPath expects. For key
                             // "a.module\vdmNode01" the rewrite later turns it into
                             // "C:\data\in.csv" + KeywordPrefix + "a.module\in.csv".
-                            iconInfo[10] = iconInfo[10] + lines[i] + Constants.KeywordPrefix + lines[i];
+                            iconInfo[(int)VMSColumn.GraphBase] = iconInfo[(int)VMSColumn.GraphBase] + lines[i] + Constants.KeywordPrefix + lines[i];
                         }
                     }
 
-                    iconInfo[5] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.GraphDisplay] = resultData.Trim();
 
 
                     //"■情報出力一覧表"から　基本情報のファイルから読み込み
@@ -1010,12 +1010,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[11] = resultData;
+                        iconInfo[(int)VMSColumn.TableBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[11] = "";
+                        iconInfo[(int)VMSColumn.TableBase] = "";
                     }
 
                     // "■情報出力一覧表"から　基本情報のファイルから読み込み
@@ -1033,7 +1033,7 @@ namespace VMSReport
 
                     // 系統図の内容で、関係ファイルがないものは除く
                     lines = resultData.Split('\n');
-                    resultDefault = iconInfo[11];
+                    resultDefault = iconInfo[(int)VMSColumn.TableBase];
                     confList = resultDefault.Split('\n');
                     resultData = "";
 
@@ -1047,7 +1047,7 @@ namespace VMSReport
                         }
                     }
 
-                    iconInfo[6] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.TableDisplay] = resultData.Trim();
 
 
                     //"■情報受入一覧表"から　基本情報のファイルから読み込み
@@ -1060,12 +1060,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[12] = resultData;
+                        iconInfo[(int)VMSColumn.InputDataBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[12] = "";
+                        iconInfo[(int)VMSColumn.InputDataBase] = "";
                     }
 
                     // "■情報受入一覧表"から　基本情報のファイルから読み込み
@@ -1083,7 +1083,7 @@ namespace VMSReport
 
                     // 系統図の内容で、関係ファイルがないものは除く
                     lines = resultData.Split('\n');
-                    resultDefault = iconInfo[12];
+                    resultDefault = iconInfo[(int)VMSColumn.InputDataBase];
                     confList = resultDefault.Split('\n');
                     resultData = "";
 
@@ -1095,7 +1095,7 @@ namespace VMSReport
                         }
                     }
 
-                    iconInfo[7] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.InputDataDisplay] = resultData.Trim();
 
 
                     // "■処理内容件数"から　表示情報ファイルから読み込み
@@ -1109,7 +1109,7 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[8] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.MaxRows] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     //"■最後に残した作業順位バックアップ"から　表示情報ファイルから読み込み。ない場合は99999999
                     resultData = "";
@@ -1124,12 +1124,12 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[13] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.LastOrder] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     // もし何もない場合は、99999999
-                    if (iconInfo[13] == "")
+                    if (iconInfo[(int)VMSColumn.LastOrder] == "")
                     {
-                        iconInfo[13] = "99999999";
+                        iconInfo[(int)VMSColumn.LastOrder] = "99999999";
                     }
 
                     // ファイルとストリームを閉じる
@@ -1146,13 +1146,13 @@ namespace VMSReport
                 }
 
                 // 関連パス修正処理
-                iconInfo[9] = CorrectRelationPath(iconInfo[0], iconInfo[9]);
+                iconInfo[(int)VMSColumn.OptionBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.OptionBase]);
                 // The rewrite runs after the try block and after slot 10 may have gained entries,
                 // so those entries are rewritten too; each path part is moved under the key's
                 // folder.
-                iconInfo[10] = CorrectRelationPath(iconInfo[0], iconInfo[10]);
-                iconInfo[11] = CorrectRelationPath(iconInfo[0], iconInfo[11]);
-                iconInfo[12] = CorrectRelationPath(iconInfo[0], iconInfo[12]);
+                iconInfo[(int)VMSColumn.GraphBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.GraphBase]);
+                iconInfo[(int)VMSColumn.TableBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.TableBase]);
+                iconInfo[(int)VMSColumn.InputDataBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.InputDataBase]);
             }
 
             // 同じフォルダに、アイコン情報ファイルのみある場合（実はこれが基本的な前提部分）
@@ -1178,7 +1178,7 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[1] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.Name] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
 
                     // "■REPORT説明欄"から　アイコン情報ファイルから読み込み
@@ -1192,11 +1192,11 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[2] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.Memo] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     // 説明欄のベースはアイコン自身の説明、最後に残した作業順位は何もない場合の99999999
-                    iconInfo[3] = iconInfo[2];
-                    iconInfo[13] = "99999999";
+                    iconInfo[(int)VMSColumn.MemoBase] = iconInfo[(int)VMSColumn.Memo];
+                    iconInfo[(int)VMSColumn.LastOrder] = "99999999";
 
                     //"■設定項目一覧"から　アイコン情報ファイル から読み込み
                     resultData = "";
@@ -1208,12 +1208,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[9] = resultData;
+                        iconInfo[(int)VMSColumn.OptionBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[9] = "";
+                        iconInfo[(int)VMSColumn.OptionBase] = "";
                     }
 
                     // "■設定項目一覧"から　アイコン情報ファイルから読み込み
@@ -1230,14 +1230,14 @@ namespace VMSReport
                     resultData = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     // 設定機能推移図の内容自体が空の場合は、表示情報も空
-                    if (iconInfo[9].Trim() == "")
+                    if (iconInfo[(int)VMSColumn.OptionBase].Trim() == "")
                     {
                         // Same "×" rule as the other branches, checked against slot 9 read just
                         // above.
                         resultData = "×";
                     }
 
-                    iconInfo[4] = resultData;
+                    iconInfo[(int)VMSColumn.OptionDisplay] = resultData;
 
 
                     //"■処理機能系統図"から　基本情報のファイルから読み込み
@@ -1250,12 +1250,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[10] = resultData;
+                        iconInfo[(int)VMSColumn.GraphBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[10] = "";
+                        iconInfo[(int)VMSColumn.GraphBase] = "";
                     }
 
                     // "■処理機能系統図"から　アイコン情報ファイルから読み込み
@@ -1275,7 +1275,7 @@ namespace VMSReport
                     lines = resultData.Split('\n');
                     // Slot 10 is used as read; unlike the branch with a display file, no absolute
                     // paths are added here.
-                    confList = iconInfo[10].Split('\n');
+                    confList = iconInfo[(int)VMSColumn.GraphBase].Split('\n');
                     resultData = "";
 
                     for (i = 0; i < lines.Length; i++)
@@ -1287,7 +1287,7 @@ namespace VMSReport
                     }
 
                     // Lines not found in slot 10 are dropped, as in the other branches.
-                    iconInfo[5] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.GraphDisplay] = resultData.Trim();
 
 
                     //"■情報出力一覧表"から　基本情報のファイルから読み込み
@@ -1300,12 +1300,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[11] = resultData;
+                        iconInfo[(int)VMSColumn.TableBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[11] = "";
+                        iconInfo[(int)VMSColumn.TableBase] = "";
                     }
 
                     // "■情報出力一覧表"から　アイコン情報ファイルから読み込み
@@ -1323,7 +1323,7 @@ namespace VMSReport
 
                     // 表示処理情報ファイルの内容で、関係ファイルがないものは除く
                     lines = resultData.Split('\n');
-                    confList = iconInfo[11].Split('\n');
+                    confList = iconInfo[(int)VMSColumn.TableBase].Split('\n');
                     resultData = "";
 
                     for (i = 0; i < lines.Length; i++)
@@ -1334,7 +1334,7 @@ namespace VMSReport
                         }
                     }
 
-                    iconInfo[6] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.TableDisplay] = resultData.Trim();
 
 
                     //"■情報受入一覧表"から　基本情報のファイルから読み込み
@@ -1347,12 +1347,12 @@ namespace VMSReport
                     if (blnGet)
                     {
                         // 基本情報としてセット
-                        iconInfo[12] = resultData;
+                        iconInfo[(int)VMSColumn.InputDataBase] = resultData;
                     }
                     else
                     {
                         // 基本情報は空
-                        iconInfo[12] = "";
+                        iconInfo[(int)VMSColumn.InputDataBase] = "";
                     }
 
                     // "■情報受入一覧表"から　アイコン情報ファイルから読み込み
@@ -1370,7 +1370,7 @@ namespace VMSReport
 
                     // 系統図の内容で、関係ファイルがないものは除く
                     lines = resultData.Split('\n');
-                    confList = iconInfo[12].Split('\n');
+                    confList = iconInfo[(int)VMSColumn.InputDataBase].Split('\n');
                     resultData = "";
 
                     for (i = 0; i < lines.Length; i++)
@@ -1381,7 +1381,7 @@ namespace VMSReport
                         }
                     }
 
-                    iconInfo[7] = resultData.Trim();
+                    iconInfo[(int)VMSColumn.InputDataDisplay] = resultData.Trim();
 
 
                     // "■処理内容件数"から　基本情報のファイルから読み込み
@@ -1395,7 +1395,7 @@ namespace VMSReport
                     blnDefault = false;
 
                     // 規則に従って構築
-                    iconInfo[8] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
+                    iconInfo[(int)VMSColumn.MaxRows] = Constants.RuleDefaultBackup(blnGet, blnDefault, resultData, resultDefault);
 
                     // ストリームを閉じる
                     iconReadStream.Close();
@@ -1408,10 +1408,10 @@ namespace VMSReport
                 }
 
                 // 関連パス修正処理
-                iconInfo[9] = CorrectRelationPath(iconInfo[0], iconInfo[9]);
-                iconInfo[10] = CorrectRelationPath(iconInfo[0], iconInfo[10]);
-                iconInfo[11] = CorrectRelationPath(iconInfo[0], iconInfo[11]);
-                iconInfo[12] = CorrectRelationPath(iconInfo[0], iconInfo[12]);
+                iconInfo[(int)VMSColumn.OptionBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.OptionBase]);
+                iconInfo[(int)VMSColumn.GraphBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.GraphBase]);
+                iconInfo[(int)VMSColumn.TableBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.TableBase]);
+                iconInfo[(int)VMSColumn.InputDataBase] = CorrectRelationPath(iconInfo[(int)VMSColumn.Key], iconInfo[(int)VMSColumn.InputDataBase]);
             }
             else
             {

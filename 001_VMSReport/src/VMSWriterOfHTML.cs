@@ -72,33 +72,33 @@ namespace VMSReport
 					ErrorLog.WriteLine("アイコン情報は読み込めませんでした。" + aReader.IconInfoList[n]);
 					continue;
 				}
-				aList.Append("<li><a href=\"" + Constants.HTMLContentsFileNameRight + "#node" + n + "\" target=\"right\">" + Html(aContents[1]) + "</a></li>\n");
-				aDetail.Append("<h2 id=\"node" + n + "\">" + Html(aContents[1]) + "</h2>\n<p>" + Html(aContents[2]) + "</p>\n");
-				if (aContents[4].Trim() == "○")
+				aList.Append("<li><a href=\"" + Constants.HTMLContentsFileNameRight + "#node" + n + "\" target=\"right\">" + Html(aContents[(int)VMSColumn.Name]) + "</a></li>\n");
+				aDetail.Append("<h2 id=\"node" + n + "\">" + Html(aContents[(int)VMSColumn.Name]) + "</h2>\n<p>" + Html(aContents[(int)VMSColumn.Memo]) + "</p>\n");
+				if (aContents[(int)VMSColumn.OptionDisplay].Trim() == "○")
 				{
-					foreach (string strLine in aContents[9].Split('\n'))
+					foreach (string strLine in aContents[(int)VMSColumn.OptionBase].Split('\n'))
 					{
 						string strFile = FindFile(strLine, new string[0]);
 						aDetail.Append("<pre>" + Html(strFile == null ? strLine : File.ReadAllText(strFile, Constants.Enc)) + "</pre>\n");
 					}
 				}
-				foreach (string strLine in Chosen(aContents[5]))
+				foreach (string strLine in Chosen(aContents[(int)VMSColumn.GraphDisplay]))
 				{
-					string strFile = FindFile(strLine, aContents[10].Split('\n'));
+					string strFile = FindFile(strLine, aContents[(int)VMSColumn.GraphBase].Split('\n'));
 					if (strFile == null) continue;
 					string strCopy = n + "_" + Path.GetFileName(strFile);
 					File.Copy(strFile, Path.Combine(strContentsPath, strCopy), true);
 					aDetail.Append("<p>" + Html(strLine) + "<br><img src=\"" + strCopy + "\"></p>\n");
 				}
 				int iMaxRows;
-				if (!int.TryParse(aContents[8].Replace(",", ""), out iMaxRows)) iMaxRows = 1000;
-				foreach (string strLine in Chosen(aContents[6]))
+				if (!int.TryParse(aContents[(int)VMSColumn.MaxRows].Replace(",", ""), out iMaxRows)) iMaxRows = 1000;
+				foreach (string strLine in Chosen(aContents[(int)VMSColumn.TableDisplay]))
 				{
-					AppendTable(aDetail, strLine, FindFile(strLine, aContents[11].Split('\n')), iMaxRows);
+					AppendTable(aDetail, strLine, FindFile(strLine, aContents[(int)VMSColumn.TableBase].Split('\n')), iMaxRows);
 				}
-				foreach (string strLine in Chosen(aContents[7]))
+				foreach (string strLine in Chosen(aContents[(int)VMSColumn.InputDataDisplay]))
 				{
-					AppendTable(aDetail, strLine, FindFile(strLine, aContents[12].Split('\n')), iMaxRows);
+					AppendTable(aDetail, strLine, FindFile(strLine, aContents[(int)VMSColumn.InputDataBase].Split('\n')), iMaxRows);
 				}
 			}
 			aList.Append("</ul>\n");

@@ -732,34 +732,34 @@ namespace VMSReport
 					// stays blank otherwise.
 					if( aReader.GetIconInfo(strKey, ref aContents) == true){
 
-						gridIcon[this.clnName.Index,row].Value = aContents[1];
-						gridIcon[this.clnMemo.Index,row].Value = aContents[2];
-						gridIcon[this.clnMemoBase.Index,row].Value = aContents[3];
+						gridIcon[this.clnName.Index,row].Value = aContents[(int)VMSColumn.Name];
+						gridIcon[this.clnMemo.Index,row].Value = aContents[(int)VMSColumn.Memo];
+						gridIcon[this.clnMemoBase.Index,row].Value = aContents[(int)VMSColumn.MemoBase];
 						// An empty option setting is shown as "×", the same mark the double-click
 						// toggles use for off.
-						if( aContents[4].Trim()=="" ){
+						if( aContents[(int)VMSColumn.OptionDisplay].Trim()=="" ){
 							gridIcon[this.clnOptionDisplay.Index,row].Value = "×";
 						} else {
-							gridIcon[this.clnOptionDisplay.Index,row].Value = aContents[4];
+							gridIcon[this.clnOptionDisplay.Index,row].Value = aContents[(int)VMSColumn.OptionDisplay];
 						}
 						// Each display column is paired with a base column: index 4 with 9, 5 with
 						// 10, 6 with 11 and 7 with 12.
-						gridIcon[this.clnOptionBase.Index,row].Value = aContents[9];
-						gridIcon[this.clnGraphDisplay.Index,row].Value = aContents[5];
-						gridIcon[this.clnGraphBase.Index,row].Value = aContents[10];
-						gridIcon[this.clnTableDisplay.Index,row].Value = aContents[6];
-						gridIcon[this.clnTableBase.Index,row].Value = aContents[11];
-						gridIcon[this.clnInputDataDisplay.Index,row].Value = aContents[7];
-						gridIcon[this.clnInputDataBase.Index,row].Value = aContents[12];
+						gridIcon[this.clnOptionBase.Index,row].Value = aContents[(int)VMSColumn.OptionBase];
+						gridIcon[this.clnGraphDisplay.Index,row].Value = aContents[(int)VMSColumn.GraphDisplay];
+						gridIcon[this.clnGraphBase.Index,row].Value = aContents[(int)VMSColumn.GraphBase];
+						gridIcon[this.clnTableDisplay.Index,row].Value = aContents[(int)VMSColumn.TableDisplay];
+						gridIcon[this.clnTableBase.Index,row].Value = aContents[(int)VMSColumn.TableBase];
+						gridIcon[this.clnInputDataDisplay.Index,row].Value = aContents[(int)VMSColumn.InputDataDisplay];
+						gridIcon[this.clnInputDataBase.Index,row].Value = aContents[(int)VMSColumn.InputDataBase];
 						// A missing row limit becomes 1000 before formatting, the same default
 						// used by CellEndEdit and the header double-click.
-						if( aContents[8]=="" ){
-							aContents[8]="1000";
+						if( aContents[(int)VMSColumn.MaxRows]=="" ){
+							aContents[(int)VMSColumn.MaxRows]="1000";
 						}
-						gridIcon[this.clnMaxRows.Index,row].Value = Constants.NumberFormat(aContents[8]);
+						gridIcon[this.clnMaxRows.Index,row].Value = Constants.NumberFormat(aContents[(int)VMSColumn.MaxRows]);
 
 						// Order value that drives the ascending sort after loading.
-						gridIcon[this.clnLastOrder.Index,row].Value = aContents[13];
+						gridIcon[this.clnLastOrder.Index,row].Value = aContents[(int)VMSColumn.LastOrder];
 					}
 				}
 			}
@@ -920,18 +920,18 @@ namespace VMSReport
 				}
 				gridIcon[e.ColumnIndex, e.RowIndex].Value = strWorkDisplay;
 			} else {
-				string strBaceItem = "";
+				string strBaseItem = "";
 				string strListItem;
 				// Each list column is read together with its base column, which supplies the full
 				// set of entries for the popup.
 				if( e.ColumnIndex == clnGraphDisplay.Index ){
-					strBaceItem = Convert.ToString(gridIcon[clnGraphBase.Index, e.RowIndex].Value).Trim();
+					strBaseItem = Convert.ToString(gridIcon[clnGraphBase.Index, e.RowIndex].Value).Trim();
 					strListItem = Convert.ToString(gridIcon[clnGraphDisplay.Index, e.RowIndex].Value).Trim();
 				} else if( e.ColumnIndex == clnTableDisplay.Index ){
-					strBaceItem = Convert.ToString(gridIcon[clnTableBase.Index, e.RowIndex].Value).Trim();
+					strBaseItem = Convert.ToString(gridIcon[clnTableBase.Index, e.RowIndex].Value).Trim();
 					strListItem = Convert.ToString(gridIcon[clnTableDisplay.Index, e.RowIndex].Value).Trim();
 				} else if( e.ColumnIndex == clnInputDataDisplay.Index ){
-					strBaceItem = Convert.ToString(gridIcon[clnInputDataBase.Index, e.RowIndex].Value).Trim();
+					strBaseItem = Convert.ToString(gridIcon[clnInputDataBase.Index, e.RowIndex].Value).Trim();
 					strListItem = Convert.ToString(gridIcon[clnInputDataDisplay.Index, e.RowIndex].Value).Trim();
 				} else{
 					gridIcon[clnOptionDisplay.Index, e.RowIndex].Value = "";
@@ -947,7 +947,7 @@ namespace VMSReport
 				frmReportingDetail frm = new frmReportingDetail(this, gridIcon.CurrentCell.RowIndex, gridIcon.CurrentCell.ColumnIndex);
 				// When SetListItem returns false there is nothing to offer, so a message is shown
 				// instead of the popup.
-				if( frm.SetListItem(strListItem, strBaceItem) == false ){
+				if( frm.SetListItem(strListItem, strBaseItem) == false ){
 					MessageBox.Show("出力可能な内容はありません。", Constants.MessageTitle, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					return;
 				}
