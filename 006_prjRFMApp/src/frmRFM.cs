@@ -9,336 +9,308 @@ namespace prjRFMApp
 	{
 		public bool loadInfo()
 		{
-			bool tmp_isLoadInfo = default;
 			string paramValue;
-			string[] paramValue2;
-			string rchValue;
+			string[] valueParts;
+			string infoValue;
 			object ret_val;
-			DataGridView dataGrid;
 
 			// 各パラメータの意味や設定方法は、定型外問い合わせメイン（exe）を参照してください。
-			rchValue = "";
+			infoValue = "";
 			paramValue = "";
 			isLoadingInfo = true;
 			DateTimePicker1.Format = DateTimePickerFormat.Short;
 			DateTimePicker3.Format = DateTimePickerFormat.Short;
 
 			paramValue = "顧客ID";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 顧客ＩＤ
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			ComboBox2.Text = rchValue;
+			ComboBox2.Text = infoValue;
 
 
 			paramValue = "購買額";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 購買額
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			ComboBox7.Text = rchValue;
+			ComboBox7.Text = infoValue;
 
 
 			paramValue = "購買日";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 購買日
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			ComboBox6.Text = rchValue;
+			ComboBox6.Text = infoValue;
 
 
 			paramValue = "購買日.Format";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 購買日フォーマット
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
 
-			fmtStrA = rchValue;
+			fmtStrA = infoValue;
 			Label11.Text = "（日付形式＝" + Strings.Trim(fmtStrA) + "）";
 			paramValue = "終了日";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 終了日
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			if (Operators.CompareString(rchValue, "指定しない", false) == 0)
+			if (Operators.CompareString(infoValue, "指定しない", false) == 0)
 			{
 				RadioButton12.Checked = true;
 			}
 			else
 			{
-				paramValue2 = Strings.Split(rchValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
-				if (Operators.CompareString(paramValue2[0], "固定", false) == 0)
+				valueParts = Strings.Split(infoValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+				if (Operators.CompareString(valueParts[0], "固定", false) == 0)
 				{
 					RadioButton8.Checked = true;
-					DateTimePicker3.Value = Conversions.ToDate(paramValue2[1]);
+					DateTimePicker3.Value = Conversions.ToDate(valueParts[1]);
 				}
 			}
 
 			paramValue = "開始日";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 開始日
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
 
-			if (Operators.CompareString(rchValue, "指定しない", false) == 0)
+			if (Operators.CompareString(infoValue, "指定しない", false) == 0)
 			{
 				RadioButton11.Checked = true;
 			}
 			else
 			{
-				paramValue2 = Strings.Split(rchValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
-				if (Operators.CompareString(paramValue2[0], "固定", false) == 0)
+				valueParts = Strings.Split(infoValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+				if (Operators.CompareString(valueParts[0], "固定", false) == 0)
 				{
 					RadioButton9.Checked = true;
-					DateTimePicker1.Value = Conversions.ToDate(paramValue2[1]);
+					DateTimePicker1.Value = Conversions.ToDate(valueParts[1]);
 				}
-				else if (Operators.CompareString(paramValue2[0], "終了日より", false) == 0)
+				else if (Operators.CompareString(valueParts[0], "終了日より", false) == 0)
 				{
-					NumericUpDown8.Value = Conversions.ToLong(paramValue2[1]);
-					ComboBox5.Text = paramValue2[2];
+					NumericUpDown8.Value = Conversions.ToLong(valueParts[1]);
+					ComboBox5.Text = valueParts[2];
 					RadioButton10.Checked = true;
 				}
 			}
 
 			paramValue = "スコア計算用重み";
 
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
 
 			// スコア計算用重み
-			paramValue2 = Strings.Split(rchValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
-			NumericUpDown1.Value = Conversions.ToLong(paramValue2[0]);
-			NumericUpDown2.Value = Conversions.ToLong(paramValue2[1]);
-			NumericUpDown3.Value = Conversions.ToLong(paramValue2[2]);
+			valueParts = Strings.Split(infoValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+			NumericUpDown1.Value = Conversions.ToLong(valueParts[0]);
+			NumericUpDown2.Value = Conversions.ToLong(valueParts[1]);
+			NumericUpDown3.Value = Conversions.ToLong(valueParts[2]);
 
 			paramValue = "R.グループ数";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 分割数（Ｒ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			NumericUpDown4.Value = Conversions.ToLong(rchValue);
+			NumericUpDown4.Value = Conversions.ToLong(infoValue);
 
 
 			paramValue = "R.取得件数";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 出力件数（Ｒ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			NumericUpDown5.Value = Conversions.ToLong(rchValue);
+			NumericUpDown5.Value = Conversions.ToLong(infoValue);
 
 
 			paramValue = "R.分割方法";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 分割方法１の指定（Ｒ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			if (Operators.CompareString(rchValue, "等間隔分割", false) == 0)
+			if (Operators.CompareString(infoValue, "等間隔分割", false) == 0)
 			{
 				RadioButton13.Checked = true;
 			}
-			else if (Operators.CompareString(rchValue, "等数分割", false) == 0)
+			else if (Operators.CompareString(infoValue, "等数分割", false) == 0)
 			{
 				RadioButton2.Checked = true;
 			}
-			else if (Operators.CompareString(rchValue, "固定分割点", false) == 0)
+			else if (Operators.CompareString(infoValue, "固定分割点", false) == 0)
 			{
 				RadioButton1.Checked = true;
 
 				paramValue = "R.分割点";
-				ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+				ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 				// 固定分割点
 				if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 				{
 					isLoadingInfo = false;
-					tmp_isLoadInfo = false;
-					return tmp_isLoadInfo;
+					return false;
 				}
 
-				paramValue2 = Strings.Split(rchValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
-				dataGrid = DataGridView1;
-				setDataGrid(ref dataGrid, Convert.ToInt64(NumericUpDown4.Value), paramValue2);
-				DataGridView1 = dataGrid;
+				valueParts = Strings.Split(infoValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+				setDataGrid(ref DataGridView1, Convert.ToInt64(NumericUpDown4.Value), valueParts);
 			}
 
 
 			paramValue = "F.グループ数";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 分割数（Ｆ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			NumericUpDown6.Value = Conversions.ToLong(rchValue);
+			NumericUpDown6.Value = Conversions.ToLong(infoValue);
 
 
 			paramValue = "F.分割方法";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 分割方法１の指定（Ｆ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			if (Operators.CompareString(rchValue, "等間隔分割", false) == 0)
+			if (Operators.CompareString(infoValue, "等間隔分割", false) == 0)
 			{
 				RadioButton3.Checked = true;
 			}
-			else if (Operators.CompareString(rchValue, "等数分割", false) == 0)
+			else if (Operators.CompareString(infoValue, "等数分割", false) == 0)
 			{
 				RadioButton7.Checked = true;
 			}
-			else if (Operators.CompareString(rchValue, "固定分割点", false) == 0)
+			else if (Operators.CompareString(infoValue, "固定分割点", false) == 0)
 			{
 				RadioButton4.Checked = true;
 
 				paramValue = "F.分割点";
-				ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+				ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 				// 固定分割点
 				if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 				{
 					isLoadingInfo = false;
-					tmp_isLoadInfo = false;
-					return tmp_isLoadInfo;
+					return false;
 				}
 
-				paramValue2 = Strings.Split(rchValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
-				dataGrid = DataGridView2;
-				setDataGrid(ref dataGrid, Convert.ToInt64(NumericUpDown6.Value), paramValue2);
-				DataGridView2 = dataGrid;
+				valueParts = Strings.Split(infoValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+				setDataGrid(ref DataGridView2, Convert.ToInt64(NumericUpDown6.Value), valueParts);
 			}
 
 
 			paramValue = "M.グループ数";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 分割数（Ｍ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			NumericUpDown7.Value = Conversions.ToLong(rchValue);
+			NumericUpDown7.Value = Conversions.ToLong(infoValue);
 
 
 			paramValue = "M.分割方法";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 分割方法１の指定（Ｍ）
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			if (Operators.CompareString(rchValue, "等間隔分割", false) == 0)
+			if (Operators.CompareString(infoValue, "等間隔分割", false) == 0)
 			{
 				RadioButton5.Checked = true;
 			}
-			else if (Operators.CompareString(rchValue, "等数分割", false) == 0)
+			else if (Operators.CompareString(infoValue, "等数分割", false) == 0)
 			{
 				RadioButton14.Checked = true;
 			}
-			else if (Operators.CompareString(rchValue, "固定分割点", false) == 0)
+			else if (Operators.CompareString(infoValue, "固定分割点", false) == 0)
 			{
 				RadioButton6.Checked = true;
 
 				paramValue = "M.分割点";
-				ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+				ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 				// 固定分割点
 				if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 				{
 					isLoadingInfo = false;
-					tmp_isLoadInfo = false;
-					return tmp_isLoadInfo;
+					return false;
 				}
 
-				paramValue2 = Strings.Split(rchValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
-				dataGrid = DataGridView3;
-				setDataGrid(ref dataGrid, Convert.ToInt64(NumericUpDown7.Value), paramValue2);
-				DataGridView3 = dataGrid;
+				valueParts = Strings.Split(infoValue, ",", -1, Microsoft.VisualBasic.CompareMethod.Binary);
+				setDataGrid(ref DataGridView3, Convert.ToInt64(NumericUpDown7.Value), valueParts);
 			}
 
 
 			paramValue = "結果列名の拡張子";
-			ret_val = callReadInfoMsg(ref paramValue, ref rchValue);
+			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 
 			// 結果列名の拡張子
 			if (Operators.ConditionalCompareObjectEqual(ret_val, false, false))
 			{
 				isLoadingInfo = false;
-				tmp_isLoadInfo = false;
-				return tmp_isLoadInfo;
+				return false;
 			}
-			TextBox1.Text = rchValue;
+			TextBox1.Text = infoValue;
 
 			isLoadingInfo = false;
-			tmp_isLoadInfo = true;
-
-			return tmp_isLoadInfo;
+			return true;
 		}
 
-		private object callReadInfoMsg(ref string paramValue, ref string rchValue)
+		private object callReadInfoMsg(ref string paramValue, ref string infoValue)
 		{
-			object[] args = new object[] { paramValue, rchValue };
+			object[] args = new object[] { paramValue, infoValue };
 			bool[] copyBack = new bool[] { true, true };
 			object ret_val = NewLateBinding.LateGet(m_vmsObj, null, "readInfoMsg", args, null, null, copyBack);
 			if (copyBack[0])
@@ -347,7 +319,7 @@ namespace prjRFMApp
 			}
 			if (copyBack[1])
 			{
-				rchValue = Conversions.ToString(args[1]);
+				infoValue = Conversions.ToString(args[1]);
 			}
 			return ret_val;
 		}
@@ -356,17 +328,8 @@ namespace prjRFMApp
 		{
 			// 各パラメータの意味や設定方法は、定型外問い合わせメイン（exe）を参照してください。
 
-			bool tmp_valid;
-
-			tmp_valid = true;
-
 			// 編集中のセルを確定する。数値でないセルは CellValidating が拒否し、false を返す
-			if (!(DataGridView1.EndEdit() && DataGridView2.EndEdit() && DataGridView3.EndEdit()))
-			{
-				tmp_valid = false;
-			}
-
-			return tmp_valid;
+			return DataGridView1.EndEdit() && DataGridView2.EndEdit() && DataGridView3.EndEdit();
 		}
 
 		public void makeScriptFile(string scriptFile)
@@ -375,8 +338,7 @@ namespace prjRFMApp
 			// 各パラメータの意味や設定方法は、定型外問い合わせメイン（exe）を参照してください。
 
 			string lineTxt;
-			short chNum;
-			chNum = (short)FileSystem.FreeFile();
+			int chNum = FileSystem.FreeFile();
 			FileSystem.FileOpen(chNum, scriptFile, OpenMode.Output, OpenAccess.Default, OpenShare.Default, -1);
 
 

@@ -29,7 +29,6 @@ namespace prjRFMApp
 
 		public static bool asInteger(string a, ref int ans)
 		{
-			bool asInteger = false;
 			try
 			{
 				ans = checked((int)Conversions.ToLong(a));
@@ -37,33 +36,24 @@ namespace prjRFMApp
 				if (p.Length - 1 >= 1)
 					return false;
 			}
-			catch (Exception exception)
+			catch (Exception)
 			{
-				ProjectData.SetProjectError(exception);
-				asInteger = false;
-				ProjectData.ClearProjectError();
-				return asInteger;
+				return false;
 			}
-			asInteger = true;
-			return asInteger;
+			return true;
 		}
 
 		public static bool asDouble(string a, ref double ans)
 		{
-			bool asDouble = false;
 			try
 			{
 				ans = Conversions.ToDouble(a);
 			}
-			catch (Exception exception)
+			catch (Exception)
 			{
-				ProjectData.SetProjectError(exception);
-				asDouble = false;
-				ProjectData.ClearProjectError();
-				return asDouble;
+				return false;
 			}
-			asDouble = true;
-			return asDouble;
+			return true;
 		}
 
 		public static long searchIndex(ref string[] nameList, string name)

@@ -16,11 +16,11 @@ namespace prjRFMApp
 
 		public bool makeGridList(string markStr, ref DataGridView dgV)
 		{
-			if (b)
+			if (isMakingGridList)
 			{
 				return true;
 			}
-			b = true;
+			isMakingGridList = true;
 
 			long divCount = 0;
 			if (markStr == "R" | markStr == "R1")
@@ -49,11 +49,11 @@ namespace prjRFMApp
 			string[] borders = new string[checked((int)divCount + 1)];
 			if (!blocking(markStr, method, divCount, ref borders))
 			{
-				b = false;
+				isMakingGridList = false;
 				return false;
 			}
 			setDataGrid(ref dgV, divCount, borders);
-			b = false;
+			isMakingGridList = false;
 			return true;
 		}
 
@@ -131,9 +131,7 @@ namespace prjRFMApp
 				DataGridView1.Enabled = true;
 				if (!isLoadingInfo)
 				{
-					DataGridView grid = DataGridView1;
-					bool found = this.makeGridList("R", ref grid);
-					DataGridView1 = grid;
+					bool found = makeGridList("R", ref DataGridView1);
 					if (found == false)
 					{
 						Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -153,9 +151,7 @@ namespace prjRFMApp
 				DataGridView2.Enabled = true;
 				if (!isLoadingInfo)
 				{
-					DataGridView grid = DataGridView2;
-					bool found = this.makeGridList("F", ref grid);
-					DataGridView2 = grid;
+					bool found = makeGridList("F", ref DataGridView2);
 					if (found == false)
 					{
 						Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -176,9 +172,7 @@ namespace prjRFMApp
 				DataGridView3.Enabled = true;
 				if (!isLoadingInfo)
 				{
-					DataGridView grid = DataGridView3;
-					bool found = this.makeGridList("M", ref grid);
-					DataGridView3 = grid;
+					bool found = makeGridList("M", ref DataGridView3);
 					if (found == false)
 					{
 						Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -196,9 +190,7 @@ namespace prjRFMApp
 			if (RadioButton1.Checked)
 			{
 				DataGridView1.Enabled = true;
-				DataGridView grid = DataGridView1;
-				bool found = this.makeGridList("R1", ref grid);
-				DataGridView1 = grid;
+				bool found = makeGridList("R1", ref DataGridView1);
 				if (found == false)
 				{
 					Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -215,9 +207,7 @@ namespace prjRFMApp
 			if (RadioButton4.Checked)
 			{
 				DataGridView2.Enabled = true;
-				DataGridView grid = DataGridView2;
-				bool found = this.makeGridList("F1", ref grid);
-				DataGridView2 = grid;
+				bool found = makeGridList("F1", ref DataGridView2);
 				if (found == false)
 				{
 					Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -234,9 +224,7 @@ namespace prjRFMApp
 			if (RadioButton6.Checked)
 			{
 				DataGridView3.Enabled = true;
-				DataGridView grid = DataGridView3;
-				bool found = this.makeGridList("M1", ref grid);
-				DataGridView3 = grid;
+				bool found = makeGridList("M1", ref DataGridView3);
 				if (found == false)
 				{
 					Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -391,9 +379,7 @@ namespace prjRFMApp
 				Button4.Enabled = true;
 				DataGridView1.Enabled = true;
 
-				DataGridView grid = DataGridView1;
-				bool found = this.makeGridList("R", ref grid);
-				DataGridView1 = grid;
+				bool found = makeGridList("R", ref DataGridView1);
 				if (found == false)
 				{
 					Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -412,9 +398,7 @@ namespace prjRFMApp
 				Button5.Enabled = true;
 				DataGridView2.Enabled = true;
 
-				DataGridView grid = DataGridView2;
-				bool found = this.makeGridList("F", ref grid);
-				DataGridView2 = grid;
+				bool found = makeGridList("F", ref DataGridView2);
 				if (found == false)
 				{
 					Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");
@@ -433,9 +417,7 @@ namespace prjRFMApp
 				Button6.Enabled = true;
 				DataGridView3.Enabled = true;
 
-				DataGridView grid = DataGridView3;
-				bool found = this.makeGridList("M", ref grid);
-				DataGridView3 = grid;
+				bool found = makeGridList("M", ref DataGridView3);
 				if (found == false)
 				{
 					Interaction.MsgBox("対象データが一件もありませんでした", MsgBoxStyle.OkOnly, "RFM分析");

@@ -62,7 +62,7 @@ namespace prjRFMApp
 
 		public void makeScriptForAllTogether(int fn)
 		{
-			long l;
+			long nGroup;
 
 			makeScriptForGroupingFunctions(fn);
 
@@ -70,9 +70,9 @@ namespace prjRFMApp
 			tmpOut = "a=rfmValue(\"rValue\");";
 
 			FileSystem.PrintLine(fn, tmpOut);
-			l = Convert.ToInt64(NumericUpDown4.Value);
+			nGroup = Convert.ToInt64(NumericUpDown4.Value);
 			if (RadioButton13.Checked) {
-				tmpOut = "eB1(a," + Conversions.ToString(l) + ",\"rScore\",?rScore);";
+				tmpOut = "eB1(a," + Conversions.ToString(nGroup) + ",\"rScore\",?rScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 				tmpOut = "foo=as.integer(max(rScore)-rScore+1);";
@@ -82,7 +82,7 @@ namespace prjRFMApp
 
 				FileSystem.PrintLine(fn, tmpOut);
 			} else if (RadioButton2.Checked) {
-				tmpOut = "eB2(a," + Conversions.ToString(l) + ",\"rScore\",?rScore);";
+				tmpOut = "eB2(a," + Conversions.ToString(nGroup) + ",\"rScore\",?rScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 				tmpOut = "foo=as.integer(max(rScore)-rScore+1);";
@@ -94,19 +94,18 @@ namespace prjRFMApp
 			} else if (RadioButton1.Checked) {
 				tmpOut = "";
 
-				long loopTo = l - 1L;
-				for (long k = 0L; k <= loopTo; k++) {
+				for (long k = 0L; k <= nGroup - 1L; k++) {
 					if (tmpOut == "") {
-						tmpOut = Conversions.ToString("b={ " + Conversions.ToString(DataGridView1.Rows[(int)k].Cells[1].Value));
+						tmpOut = "b={ " + Conversions.ToString(DataGridView1.Rows[(int)k].Cells[1].Value);
 					} else {
-						tmpOut = Conversions.ToString(tmpOut + "," + Conversions.ToString(DataGridView1.Rows[(int)k].Cells[1].Value));
+						tmpOut = tmpOut + "," + Conversions.ToString(DataGridView1.Rows[(int)k].Cells[1].Value);
 					}
 				}
 
-				tmpOut = tmpOut + "," + Conversions.ToString(Conversions.ToDouble(DataGridView1.Rows[(int)l - 1].Cells[2].Value) + 0.001) + " };";
+				tmpOut = tmpOut + "," + Conversions.ToString(Conversions.ToDouble(DataGridView1.Rows[(int)nGroup - 1].Cells[2].Value) + 0.001) + " };";
 
 				FileSystem.PrintLine(fn, tmpOut);
-				tmpOut = "eB3(a," + Conversions.ToString(l) + ",b,\"rScore\",?rScore);";
+				tmpOut = "eB3(a," + Conversions.ToString(nGroup) + ",b,\"rScore\",?rScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 				tmpOut = "foo=as.integer(max(rScore)-rScore+1);";
@@ -117,68 +116,66 @@ namespace prjRFMApp
 				FileSystem.PrintLine(fn, tmpOut);
 			}
 
-			l = Convert.ToInt64(NumericUpDown6.Value);
+			nGroup = Convert.ToInt64(NumericUpDown6.Value);
 			tmpOut = "a=rfmValue(\"fValue\");";
 
 			FileSystem.PrintLine(fn, tmpOut);
 			if (RadioButton3.Checked) {
-				tmpOut = "eB1(a," + Conversions.ToString(l) + ",\"fScore\",?fScore);";
+				tmpOut = "eB1(a," + Conversions.ToString(nGroup) + ",\"fScore\",?fScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 			} else if (RadioButton7.Checked) {
-				tmpOut = "eB2(a," + Conversions.ToString(l) + ",\"fScore\",?fScore);";
+				tmpOut = "eB2(a," + Conversions.ToString(nGroup) + ",\"fScore\",?fScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 
 			} else if (RadioButton4.Checked) {
 				tmpOut = "";
 
-				long loopTo1 = l - 1L;
-				for (long k = 0L; k <= loopTo1; k++) {
+				for (long k = 0L; k <= nGroup - 1L; k++) {
 					if (tmpOut == "") {
-						tmpOut = Conversions.ToString("b={ " + Conversions.ToString(DataGridView2.Rows[(int)k].Cells[1].Value));
+						tmpOut = "b={ " + Conversions.ToString(DataGridView2.Rows[(int)k].Cells[1].Value);
 					} else {
-						tmpOut = Conversions.ToString(tmpOut + "," + Conversions.ToString(DataGridView2.Rows[(int)k].Cells[1].Value));
+						tmpOut = tmpOut + "," + Conversions.ToString(DataGridView2.Rows[(int)k].Cells[1].Value);
 					}
 				}
 
-				tmpOut = tmpOut + "," + Conversions.ToString(Conversions.ToDouble(DataGridView2.Rows[(int)l - 1].Cells[2].Value) + 0.001) + " };";
+				tmpOut = tmpOut + "," + Conversions.ToString(Conversions.ToDouble(DataGridView2.Rows[(int)nGroup - 1].Cells[2].Value) + 0.001) + " };";
 
 				FileSystem.PrintLine(fn, tmpOut);
-				tmpOut = "eB3(a," + Conversions.ToString(l) + ",b,\"fScore\",?fScore);";
+				tmpOut = "eB3(a," + Conversions.ToString(nGroup) + ",b,\"fScore\",?fScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 			}
 
-			l = Convert.ToInt64(NumericUpDown7.Value);
+			nGroup = Convert.ToInt64(NumericUpDown7.Value);
 			tmpOut = "a=rfmValue(\"mValue\");";
 
 			FileSystem.PrintLine(fn, tmpOut);
 			if (RadioButton5.Checked) {
-				tmpOut = "eB1(a," + Conversions.ToString(l) + ",\"mScore\",?mScore);";
+				tmpOut = "eB1(a," + Conversions.ToString(nGroup) + ",\"mScore\",?mScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 			} else if (RadioButton14.Checked) {
-				tmpOut = "eB2(a," + Conversions.ToString(l) + ",\"mScore\",?mScore);";
+				tmpOut = "eB2(a," + Conversions.ToString(nGroup) + ",\"mScore\",?mScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 
 			} else if (RadioButton6.Checked) {
 				tmpOut = "";
 
-				long loopTo2 = l - 1L;
-				for (long k = 0L; k <= loopTo2; k++) {
+				for (long k = 0L; k <= nGroup - 1L; k++) {
 					if (tmpOut == "") {
-						tmpOut = Conversions.ToString("b={ " + Conversions.ToString(DataGridView3.Rows[(int)k].Cells[1].Value));
+						tmpOut = "b={ " + Conversions.ToString(DataGridView3.Rows[(int)k].Cells[1].Value);
 					} else {
-						tmpOut = Conversions.ToString(tmpOut + "," + Conversions.ToString(DataGridView3.Rows[(int)k].Cells[1].Value));
+						tmpOut = tmpOut + "," + Conversions.ToString(DataGridView3.Rows[(int)k].Cells[1].Value);
 					}
 				}
 
-				tmpOut = tmpOut + "," + Conversions.ToString(Conversions.ToDouble(DataGridView3.Rows[(int)l - 1].Cells[2].Value) + 0.001) + " };";
+				tmpOut = tmpOut + "," + Conversions.ToString(Conversions.ToDouble(DataGridView3.Rows[(int)nGroup - 1].Cells[2].Value) + 0.001) + " };";
 
 				FileSystem.PrintLine(fn, tmpOut);
-				tmpOut = "eB3(a," + Conversions.ToString(l) + ",b,\"mScore\",?mScore);";
+				tmpOut = "eB3(a," + Conversions.ToString(nGroup) + ",b,\"mScore\",?mScore);";
 
 				FileSystem.PrintLine(fn, tmpOut);
 			}
@@ -340,16 +337,15 @@ namespace prjRFMApp
 			string tmpIn;
 			bool retVal;
 			string tScript;
-			short fn;
 			long k;
 			string tmpOutRFM = "";
 
-			fn = (short)FileSystem.FreeFile();
+			int fn = FileSystem.FreeFile();
 			tmpIn = Conversions.ToString(NewLateBinding.LateGet(m_vmsObj, null, "getInputVdtFile", new object[] { 0 }, null, null, null));
-			string argscriptFile = Conversions.ToString(NewLateBinding.LateGet(m_vmsObj, null, "getOneTempFile", new object[0], null, null, null));
+			string scriptFile = Conversions.ToString(NewLateBinding.LateGet(m_vmsObj, null, "getOneTempFile", new object[0], null, null, null));
 			tmpOutRFM = Conversions.ToString(Operators.ConcatenateObject(NewLateBinding.LateGet(m_vmsObj, null, "getOneTempFile", new object[0], null, null, null), ".txt"));
 			System.IO.File.Delete(tmpOutRFM);
-			FileSystem.FileOpen((int)fn, argscriptFile, OpenMode.Output, OpenAccess.Default, OpenShare.Default, -1);
+			FileSystem.FileOpen(fn, scriptFile, OpenMode.Output, OpenAccess.Default, OpenShare.Default, -1);
 			tScript = "table=read_binary(\"" + tmpIn + "\");";
 
 			FileSystem.PrintLine(fn, tScript);
@@ -414,26 +410,24 @@ namespace prjRFMApp
 
 			FileSystem.FileClose(new int[] { fn });
 
-			object[] tmpArray1 = new object[] { argscriptFile, "FRM分析.Grouping" };
-			bool[] tmpCopyBack1 = new bool[] { true, false };
-			NewLateBinding.LateCall(m_vmsObj, null, "runMyScript", tmpArray1, null, null, tmpCopyBack1, true);
-			if (tmpCopyBack1[0]) {
-				argscriptFile = Conversions.ToString(tmpArray1[0]);
+			object[] args = new object[] { scriptFile, "FRM分析.Grouping" };
+			bool[] copyBack = new bool[] { true, false };
+			NewLateBinding.LateCall(m_vmsObj, null, "runMyScript", args, null, null, copyBack, true);
+			if (copyBack[0]) {
+				scriptFile = Conversions.ToString(args[0]);
 			}
 
 			if (!System.IO.File.Exists(tmpOutRFM)) {
 				retVal = false;
 			} else {
-				FileSystem.FileOpen((int)fn, tmpOutRFM, OpenMode.Input, OpenAccess.Default, OpenShare.Default, -1);
-				tmpOutRFM = FileSystem.LineInput((int)fn);
-				k = 0L;
-				var loopTo = nGroup;
-				for (k = 0; k <= loopTo; k++) {
-					ans[(int)k] = Strings.Format(Conversions.ToDouble(FileSystem.LineInput((int)fn)), "0.000");
+				FileSystem.FileOpen(fn, tmpOutRFM, OpenMode.Input, OpenAccess.Default, OpenShare.Default, -1);
+				tmpOutRFM = FileSystem.LineInput(fn);
+				for (k = 0; k <= nGroup; k++) {
+					ans[(int)k] = Strings.Format(Conversions.ToDouble(FileSystem.LineInput(fn)), "0.000");
 				}
 
 				FileSystem.FileClose(new int[] { fn });
-				System.IO.File.Delete(argscriptFile);
+				System.IO.File.Delete(scriptFile);
 				retVal = true;
 			}
 
@@ -449,10 +443,9 @@ namespace prjRFMApp
 			for (k = 0; k <= nGroup - 1; k++) {
 				newRow = new System.Windows.Forms.DataGridViewRow();
 				newRow.CreateCells(dgV);
-				System.Windows.Forms.DataGridViewRow argOwningControl1 = newRow;
-				argOwningControl1.Cells[0].Value = k + 1;
-				argOwningControl1.Cells[1].Value = blkAry[(int)k];
-				argOwningControl1.Cells[2].Value = blkAry[(int)k + 1];
+				newRow.Cells[0].Value = k + 1;
+				newRow.Cells[1].Value = blkAry[(int)k];
+				newRow.Cells[2].Value = blkAry[(int)k + 1];
 				dgV.Rows.Add(newRow);
 			}
 		}
