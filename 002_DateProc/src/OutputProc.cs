@@ -44,9 +44,9 @@ namespace DateProc
         /// Fills the three header arrays in index order; the names for indices 0 to 14 and 16 match
         /// the item names getBasicInfoItemTable accepts.
         /// </summary>
-        public OutputProc(Parameter prm_)
+        public OutputProc(Parameter prm)
         {
-            m_prm = prm_;
+            m_prm = prm;
 
             m_basicInfoHeader = new string[basicInfoNum];
             m_periodHeader    = new string[periodNum];
@@ -142,12 +142,12 @@ namespace DateProc
             CalcDate calcDate = new CalcDate(HolidayCalc, m_prm.getPropFileName());
 
             // 出力ファイル
-            System.IO.StreamWriter fw = null;
+            System.IO.StreamWriter resultWriter = null;
             try
             {
                 // Code page 932 is the Windows Japanese (Shift_JIS) encoding; false overwrites any
                 // existing file.
-                fw = new System.IO.StreamWriter(m_prm.getResultTableFileName(), false, System.Text.Encoding.GetEncoding(932));
+                resultWriter = new System.IO.StreamWriter(m_prm.getResultTableFileName(), false, System.Text.Encoding.GetEncoding(932));
             }
             catch
             {
@@ -157,15 +157,15 @@ namespace DateProc
 
             bool HeaderInfo = m_prm.getHeaderInfo();
 
-            System.IO.StreamReader fr1 = null;
+            System.IO.StreamReader fromReader = null;
             try
             {
-                fr1 = new System.IO.StreamReader(m_prm.getFromTableFileName(), System.Text.Encoding.Default);
+                fromReader = new System.IO.StreamReader(m_prm.getFromTableFileName(), System.Text.Encoding.Default);
                 // Reading the FromTable header here keeps it out of the data loop and supplies the
                 // prefix getHeader uses.
                 if (HeaderInfo)
                 {
-                    m_headerName = fr1.ReadLine();
+                    m_headerName = fromReader.ReadLine();
                 }
             }
             catch
@@ -182,35 +182,35 @@ namespace DateProc
             bool[] basicInfoItemTable = getBasicInfoItemTable(m_prm.getBasicInfo());
             // Columns follow the index order of the item table, not the order in which the
             // settings list them.
-            for (int tmp = 0; tmp < basicInfoItemTable.GetLength(0); tmp++)
+            for (int itemIndex = 0; itemIndex < basicInfoItemTable.GetLength(0); itemIndex++)
             {
-                if (basicInfoItemTable[tmp])
+                if (basicInfoItemTable[itemIndex])
                 {
                     // getHeader can return several comma-joined names for one item, so one flag
                     // may add more than one column.
-                    line += getHeader(m_basicInfoHeader[tmp]) + ",";
+                    line += getHeader(m_basicInfoHeader[itemIndex]) + ",";
                 }
             }
 
             // 期間情報
             bool[] periodItemTable = getPeriodItemTable(m_prm.getPeriod());
-            for (int tmp = 0; tmp < periodItemTable.GetLength(0); tmp++)
+            for (int itemIndex = 0; itemIndex < periodItemTable.GetLength(0); itemIndex++)
             {
-                if (periodItemTable[tmp])
+                if (periodItemTable[itemIndex])
                 {
-                    line += getHeader(m_periodHeader[tmp]) + ",";
+                    line += getHeader(m_periodHeader[itemIndex]) + ",";
                 }
             }
 
             // オフセット情報
             bool[] offsetUnitItemTable = getOffsetUnitItemTable(m_prm.getOffsetUnit());
-            for (int tmp = 0; tmp < offsetUnitItemTable.GetLength(0); tmp++)
+            for (int itemIndex = 0; itemIndex < offsetUnitItemTable.GetLength(0); itemIndex++)
             {
-                if (offsetUnitItemTable[tmp])
+                if (offsetUnitItemTable[itemIndex])
                 {
                     // Offset columns reuse the period names, so .Offset tells them apart, e.g.
                     // 日数.Offset.
-                    line += getHeader(m_offsetHeader[tmp]) + ".Offset" + ",";
+                    line += getHeader(m_offsetHeader[itemIndex]) + ".Offset" + ",";
                 }
             }
 
@@ -218,9 +218,9 @@ namespace DateProc
 
             // Drops the trailing comma left by the last column.
             line = line.Remove(line.Length - 1, 1);
-            fw.WriteLine(line);
+            resultWriter.WriteLine(line);
 
-            System.IO.StreamReader fr2 = null;
+            System.IO.StreamReader toReader = null;
             // The ToTable is opened only when Period lists items, and the Offset file only when
             // OffsetUnit does; their header lines are read and discarded so their first data line
             // pairs with the first FromTable data line.
@@ -228,10 +228,10 @@ namespace DateProc
             {
                 try
                 {
-                    fr2 = new System.IO.StreamReader(m_prm.getToTableFileName(), System.Text.Encoding.Default);
+                    toReader = new System.IO.StreamReader(m_prm.getToTableFileName(), System.Text.Encoding.Default);
                     if (HeaderInfo)
                     {
-                        fr2.ReadLine();
+                        toReader.ReadLine();
                     }
                 }
                 catch
@@ -241,15 +241,15 @@ namespace DateProc
                 }
             }
 
-            System.IO.StreamReader fr3 = null;
+            System.IO.StreamReader offsetReader = null;
             if (OffsetUnit.GetLength(0) > 0)
             {
                 try
                 {
-                    fr3 = new System.IO.StreamReader(m_prm.getOffsetFileName(), System.Text.Encoding.Default);
+                    offsetReader = new System.IO.StreamReader(m_prm.getOffsetFileName(), System.Text.Encoding.Default);
                     if (HeaderInfo)
                     {
-                        fr3.ReadLine();
+                        offsetReader.ReadLine();
                     }
                 }
                 catch
@@ -261,9 +261,9 @@ namespace DateProc
 
             // Each FromTable line produces exactly one output row, even when it fails to parse, so
             // input and output rows stay matched.
-            while (fr1.Peek() >= 0)
+            while (fromReader.Peek() >= 0)
             {
-                string testStr = fr1.ReadLine();
+                string fromLine = fromReader.ReadLine();
 
                 /* 年月日時分秒の計算 */
                 
@@ -276,11 +276,11 @@ namespace DateProc
                     // as an exact .NET format string applied with the invariant culture.
                     if (m_prm.getFromDateFormat() == "自動検出")
                     {
-                        fromDt = System.DateTime.Parse(testStr);
+                        fromDt = System.DateTime.Parse(fromLine);
                     }
                     else
                     {
-                        fromDt = System.DateTime.ParseExact(testStr, m_prm.getFromDateFormat(), System.Globalization.DateTimeFormatInfo.InvariantInfo, System.Globalization.DateTimeStyles.None);
+                        fromDt = System.DateTime.ParseExact(fromLine, m_prm.getFromDateFormat(), System.Globalization.DateTimeFormatInfo.InvariantInfo, System.Globalization.DateTimeStyles.None);
                     }
                 }
                 catch
@@ -300,24 +300,24 @@ namespace DateProc
                                 
                 /* 計算対象期間 */
                 bool toExchanged = true;
-                // The To line is read only when periods are requested, which keeps fr2 in step
-                // with fr1 row for row.
+                // The To line is read only when periods are requested, which keeps toReader in step
+                // with fromReader row for row.
                 if (Period.GetLength(0) > 0)
                 {
                     System.DateTime toDt;
 
-                    string testStr2 = fr2.ReadLine();
+                    string toLine = toReader.ReadLine();
 
                     // ToTable取得
                     try
                     {
                         if (m_prm.getToDateFormat() == "自動検出")
                         {
-                            toDt = System.DateTime.Parse(testStr2);
+                            toDt = System.DateTime.Parse(toLine);
                         }
                         else
                         {
-                            toDt = System.DateTime.ParseExact(testStr2, m_prm.getToDateFormat(), System.Globalization.DateTimeFormatInfo.InvariantInfo, System.Globalization.DateTimeStyles.None);
+                            toDt = System.DateTime.ParseExact(toLine, m_prm.getToDateFormat(), System.Globalization.DateTimeFormatInfo.InvariantInfo, System.Globalization.DateTimeStyles.None);
                         }
                     }
                     catch
@@ -337,9 +337,9 @@ namespace DateProc
                 {
                     // One offset per From row, applied to every requested unit; a missing or
                     // non-integer line gives placeholders and retVal 2, as a failed date does.
-                    string str4 = fr3.ReadLine();
+                    string offsetLine = offsetReader.ReadLine();
                     int offset;
-                    bool offsetExchanged = int.TryParse(str4, out offset);
+                    bool offsetExchanged = int.TryParse(offsetLine, out offset);
                     if (!offsetExchanged)
                     {
                         retVal = 2;
@@ -350,24 +350,24 @@ namespace DateProc
 
                 // Removes the trailing comma from the row.
                 line = line.Remove(line.Length - 1, 1);
-                fw.WriteLine(line);
+                resultWriter.WriteLine(line);
             }
 
-            if (fr1 != null)
+            if (fromReader != null)
             {
-                fr1.Close();
+                fromReader.Close();
             }
-            if (fr2 != null)
+            if (toReader != null)
             {
-                fr2.Close();
+                toReader.Close();
             }
-            if (fr3 != null)
+            if (offsetReader != null)
             {
-                fr3.Close();
+                offsetReader.Close();
             }
 
             // Closing the writer flushes rows still held in its buffer.
-            fw.Close();
+            resultWriter.Close();
         }
 
         /// <summary>
@@ -397,16 +397,16 @@ namespace DateProc
             string[] BasicInfo = m_prm.getBasicInfo();
 
             // Walks the fixed indices so the values line up with the header written in Output.
-            for (int tmp = 0; tmp < basicInfoItemTable.GetLength(0); tmp++)
+            for (int itemIndex = 0; itemIndex < basicInfoItemTable.GetLength(0); itemIndex++)
             {
-                if (basicInfoItemTable[tmp])
+                if (basicInfoItemTable[itemIndex])
                 {
                     // Placeholders keep the column count fixed for a date that could not be
                     // parsed.
                     if (!fromExchanged)
                     {
                         // 変換失敗
-                        if (tmp == 7)
+                        if (itemIndex == 7)
                         {
                             // For the weekday the eighth configured week name is used when more
                             // than seven exist, otherwise NA.
@@ -420,7 +420,7 @@ namespace DateProc
                                 line += "NA" + ",";
                             }
                         }
-                        else if (tmp == 6 || tmp == 7 || tmp == 11 || tmp == 12 || tmp == 13 || tmp == 14 || tmp == 16)
+                        else if (itemIndex == 6 || itemIndex == 7 || itemIndex == 11 || itemIndex == 12 || itemIndex == 13 || itemIndex == 14 || itemIndex == 16)
                         {
                             // Indices 6, 11, 12, 13, 14 and 16 get NA; the remaining numeric items
                             // 0 to 5, 8 to 10 and 15 get -99999.
@@ -434,61 +434,61 @@ namespace DateProc
                     else
                     {
                         string str = null;
-                        if (tmp == 0)
+                        if (itemIndex == 0)
                         {
                             str = calcDate.calcBasicInfoYear(fromDt);
                         }
-                        else if (tmp == 1)
+                        else if (itemIndex == 1)
                         {
                             str = calcDate.calcBasicInfoMonth(fromDt);
                         }
-                        else if (tmp == 2 )
+                        else if (itemIndex == 2 )
                         {
                             str = calcDate.calcBasicInfoDay(fromDt);
                         }
-                        else if (tmp == 3)
+                        else if (itemIndex == 3)
                         {
                             str = calcDate.calcBasicInfoHour(fromDt);
                         }
-                        else if (tmp == 4)
+                        else if (itemIndex == 4)
                         {
                             str = calcDate.calcBasicInfoMinutes(fromDt);
                         }
-                        else if (tmp == 5)
+                        else if (itemIndex == 5)
                         {
                             str = calcDate.calcBasicInfoSecond(fromDt);
                         }
-                        else if (tmp == 6)
+                        else if (itemIndex == 6)
                         {
                             str = calcDate.calcBasicInfoGozenGogo(fromDt);
                         }
-                        else if (tmp == 7)
+                        else if (itemIndex == 7)
                         {
                             string[] weekName = m_prm.getWeekName();
                             // The configured week names go to CalcDate together with the date.
                             str = calcDate.calcBasicInfoDayOfWeek(fromDt, weekName);
                         }
-                        else if (tmp == 8)
+                        else if (itemIndex == 8)
                         {
                             str = calcDate.calcBasicInfoSumWeekOfYear(fromDt);
                         }
-                        else if (tmp == 9)
+                        else if (itemIndex == 9)
                         {
                             str = calcDate.calcBasicInfoSumMonthOfYear(fromDt);
                         }
-                        else if (tmp == 10)
+                        else if (itemIndex == 10)
                         {
                             str = calcDate.calcBasicInfoSumDayOfYear(fromDt);
                         }
-                        else if (tmp == 11)
+                        else if (itemIndex == 11)
                         {
                             str = calcDate.calcBasicInfoHolidayFlag(fromDt);
                         }
-                        else if (tmp == 12)
+                        else if (itemIndex == 12)
                         {
                             str = calcDate.calcBasicInfoHolidayName(fromDt);
                         }
-                        else if (tmp == 13)
+                        else if (itemIndex == 13)
                         {
                             // Month-end and next-month-start results are formatted with the From
                             // format; under auto-detection there is no format to reuse, so
@@ -500,7 +500,7 @@ namespace DateProc
                             }
                             str = calcDate.calcBasicInfoEndOfMonth(fromDt, strFormat);
                         }
-                        else if (tmp == 14)
+                        else if (itemIndex == 14)
                         {
                             string strFormat = m_prm.getFromDateFormat();
                             if (strFormat == "自動検出")
@@ -509,7 +509,7 @@ namespace DateProc
                             }
                             str = calcDate.calcBasicInfoStartOfMonth(fromDt, strFormat);
                         }
-                        else if (tmp == 15)
+                        else if (itemIndex == 15)
                         {
                             // Re-derives the closing day for each row in the same way as the
                             // constructor; -1 is passed when no item contains 日締め.
@@ -526,7 +526,7 @@ namespace DateProc
                             }
                             str = calcDate.calcBasicInfoCloseDay(fromDt, cut);
                         }
-                        else if (tmp == 16)
+                        else if (itemIndex == 16)
                         {
                             str = calcDate.calcBasicInfoTimeOfMonth(fromDt);
                         }
@@ -570,20 +570,20 @@ namespace DateProc
             bool[] periodItemTable = getPeriodItemTable(m_prm.getPeriod());
             
             // Index order matches the header written in Output.
-            for (int tmp = 0; tmp < periodItemTable.GetLength(0); tmp++)
+            for (int itemIndex = 0; itemIndex < periodItemTable.GetLength(0); itemIndex++)
             {
-                if (periodItemTable[tmp])
+                if (periodItemTable[itemIndex])
                 {
                     // If either date failed, each column of the item gets -99999: 満年数 spans three
                     // columns and 満月数 and 満週数 two, the same split getHeader uses, so the row keeps
                     // the header's width.
                     if (!fromExchanged || !toExchanged)
                     {
-                        if (tmp ==  7)
+                        if (itemIndex ==  7)
                         {
                             line += "-99999" + "," + "-99999" + ","  + "-99999" + ",";
                         }
-                        else if (tmp == 8 || tmp == 9) 
+                        else if (itemIndex == 8 || itemIndex == 9) 
                         {
                             line += "-99999" + "," + "-99999" + ",";
                             
@@ -597,43 +597,43 @@ namespace DateProc
                     {
                         string str = null;
                         
-                        if (tmp == 0)
+                        if (itemIndex == 0)
                         {
                             str = calcDate.calcPeriodYear(fromDt, toDt);
                         }
-                        else if (tmp == 1)
+                        else if (itemIndex == 1)
                         {
                             str = calcDate.calcPeriodMonth(fromDt, toDt);
                         }
-                        else if (tmp == 2)
+                        else if (itemIndex == 2)
                         {
                             str = calcDate.calcPeriodWeek(fromDt, toDt);
                         }
-                        else if (tmp == 3)
+                        else if (itemIndex == 3)
                         {
                             str = calcDate.calcPeriodDay(fromDt, toDt);
                         }
-                        else if (tmp == 4)
+                        else if (itemIndex == 4)
                         {
                             str = calcDate.calcPeriodHour(fromDt, toDt);
                         }
-                        else if (tmp == 5)
+                        else if (itemIndex == 5)
                         {
                             str = calcDate.calcPeriodMinutes(fromDt, toDt);
                         }
-                        else if (tmp == 6)
+                        else if (itemIndex == 6)
                         {
                             str = calcDate.calcPeriodSecond(fromDt, toDt);
                         }
-                        else if (tmp == 7)
+                        else if (itemIndex == 7)
                         {
                             str = calcDate.calcPeriodSecondFullYear(fromDt, toDt);
                         }
-                        else if (tmp == 8)
+                        else if (itemIndex == 8)
                         {
                             str = calcDate.calcPeriodSecondFullMonth(fromDt, toDt);
                         }
-                        else if (tmp == 9)
+                        else if (itemIndex == 9)
                         {
                             str = calcDate.calcPeriodSecondFullWeek(fromDt, toDt);
                         }
@@ -651,9 +651,9 @@ namespace DateProc
             // オフセット情報
             bool[] offsetUnitItemTable = getOffsetUnitItemTable(m_prm.getOffsetUnit());
                                 
-            for (int tmp = 0; tmp < offsetUnitItemTable.GetLength(0); tmp++)
+            for (int itemIndex = 0; itemIndex < offsetUnitItemTable.GetLength(0); itemIndex++)
             {
-                if (offsetUnitItemTable[tmp])
+                if (offsetUnitItemTable[itemIndex])
                 {
                     if (!fromExchanged)
                     {
@@ -663,10 +663,10 @@ namespace DateProc
                     {
                         // The output format follows the From format; auto-detection falls back to
                         // yyyy/MM/dd HH:mm:ss.
-                        string mFormat = m_prm.getFromDateFormat();
-                        if (mFormat == "自動検出")
+                        string offsetFormat = m_prm.getFromDateFormat();
+                        if (offsetFormat == "自動検出")
                         {
-                            mFormat = "yyyy/MM/dd HH:mm:ss";
+                            offsetFormat = "yyyy/MM/dd HH:mm:ss";
                         }
                         else
                         {
@@ -674,45 +674,45 @@ namespace DateProc
                             // s would show no time, so  HH:mm:ss is added: yyyy/MM/dd becomes
                             // yyyy/MM/dd HH:mm:ss, while yyyy/MM/dd HH:mm stays as it is because
                             // it contains H. MM does not count, as the test is case-sensitive.
-                            if (tmp == 4 || tmp == 5 || tmp == 6)
+                            if (itemIndex == 4 || itemIndex == 5 || itemIndex == 6)
                             {
-                                if (!m_prm.HasString(mFormat, "h")
-                                    && !m_prm.HasString(mFormat, "H")
-                                    && !m_prm.HasString(mFormat, "m")
-                                    && !m_prm.HasString(mFormat, "s"))
+                                if (!m_prm.HasString(offsetFormat, "h")
+                                    && !m_prm.HasString(offsetFormat, "H")
+                                    && !m_prm.HasString(offsetFormat, "m")
+                                    && !m_prm.HasString(offsetFormat, "s"))
                                 {
-                                    mFormat += " HH:mm:ss";
+                                    offsetFormat += " HH:mm:ss";
                                 }
                             }
                         }
                         string str = null;
-                        if (tmp == 0)
+                        if (itemIndex == 0)
                         {
-                            str = calcDate.calcOffsetYear(fromDt, offset, mFormat);
+                            str = calcDate.calcOffsetYear(fromDt, offset, offsetFormat);
                         }
-                        else if (tmp == 1)
+                        else if (itemIndex == 1)
                         {
-                            str = calcDate.calcOffsetMonth(fromDt, offset, mFormat);
+                            str = calcDate.calcOffsetMonth(fromDt, offset, offsetFormat);
                         }
-                        else if (tmp == 2)
+                        else if (itemIndex == 2)
                         {
-                            str = calcDate.calcOffsetWeek(fromDt, offset, mFormat);
+                            str = calcDate.calcOffsetWeek(fromDt, offset, offsetFormat);
                         }
-                        else if (tmp == 3)
+                        else if (itemIndex == 3)
                         {
-                            str = calcDate.calcOffsetDay(fromDt, offset, mFormat);
+                            str = calcDate.calcOffsetDay(fromDt, offset, offsetFormat);
                         }
-                        else if (tmp == 4)
+                        else if (itemIndex == 4)
                         {
-                            str = calcDate.calcOffsetHour(fromDt, offset, mFormat);
+                            str = calcDate.calcOffsetHour(fromDt, offset, offsetFormat);
                         }
-                        else if (tmp == 5)
+                        else if (itemIndex == 5)
                         {
-                            str = calcDate.calcOffsetMinutes(fromDt, offset, mFormat);
+                            str = calcDate.calcOffsetMinutes(fromDt, offset, offsetFormat);
                         }
-                        else if (tmp == 6)
+                        else if (itemIndex == 6)
                         {
-                            str = calcDate.calcOffsetSecond(fromDt, offset, mFormat);
+                            str = calcDate.calcOffsetSecond(fromDt, offset, offsetFormat);
                         }
                         line += str + ",";
                     }
