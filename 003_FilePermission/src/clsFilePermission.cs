@@ -19,17 +19,17 @@ namespace FilePermission
         /// <summary>
         /// domain<<userName>>に対してのファイルのアクセス権限を確認する
         /// </summary>
-        /// <param name="domainAcount"></param>
+        /// <param name="domainAccount"></param>
         /// <param name="fileName"></param>
         /// <returns>true：書込み可能、false：書込み不可</returns>
-        public bool GetWritableByDomain(string domainAcount, string fileName)
+        public bool GetWritableByDomain(string domainAccount, string fileName)
         {
             //結果表示用
             bool Writable = false;
 
             if (debugFlag)
             {
-                System.Windows.Forms.MessageBox.Show("account: " + domainAcount + "\n\nfileName :" + fileName);
+                System.Windows.Forms.MessageBox.Show("account: " + domainAccount + "\n\nfileName :" + fileName);
             }
 
             try
@@ -45,9 +45,9 @@ namespace FilePermission
                 // Modify, or a Deny rule sets false and stops the loop. No matching rule leaves false.
                 foreach (FileSystemAccessRule ace in collection)
                 {
-                    string domainUer = ace.IdentityReference.Value;
+                    string domainUser = ace.IdentityReference.Value;
 
-                    if ((string.Compare(domainAcount, domainUer, true) == 0))
+                    if ((string.Compare(domainAccount, domainUser, true) == 0))
                     {
                         // This writes every matching rule to the console, whether or not debug
                         // mode is on.
@@ -84,17 +84,17 @@ namespace FilePermission
         /// <summary>
         /// domain<<userName>>のファイル読み取り権限を確認
         /// </summary>
-        /// <param name="domainAcount"></param>
+        /// <param name="domainAccount"></param>
         /// <param name="fileName"></param>
         /// <returns>true：読み取り専用、false: 編集可能</returns>
-        private bool GetWritableByDomainReadOnly(string domainAcount, string fileName)
+        private bool GetWritableByDomainReadOnly(string domainAccount, string fileName)
         {
             //結果表示用
             bool Writable = false;
 
             if (debugFlag)
             {
-                System.Windows.Forms.MessageBox.Show("account: " + domainAcount + "\n\nfileName :" + fileName);
+                System.Windows.Forms.MessageBox.Show("account: " + domainAccount + "\n\nfileName :" + fileName);
             }
 
             try
@@ -110,9 +110,9 @@ namespace FilePermission
                 // count.
                 foreach (FileSystemAccessRule ace in collection)
                 {
-                    string domainUer = ace.IdentityReference.Value;
+                    string domainUser = ace.IdentityReference.Value;
 
-                    if ((string.Compare(domainAcount, domainUer, true) == 0))
+                    if ((string.Compare(domainAccount, domainUser, true) == 0))
                     {
                         System.Console.WriteLine("{0}:{1}", ace.IdentityReference.Value, ace.FileSystemRights);
 
