@@ -394,17 +394,16 @@ Partial Public Class ScriptGUI
                 strRet &= (delimiter & sArray(i).Trim)
             Next
 
-            Dim delimiter2() As Char = "|".ToCharArray()
-            Dim itemArray() As String = sArray(sArray.Length - 1).Split(delimiter2)
+            Dim itemDelimiter() As Char = "|".ToCharArray()
+            Dim itemArray() As String = sArray(sArray.Length - 1).Split(itemDelimiter)
 
-            Dim delimiter3() As Char = ",".ToCharArray()
             ' If the first "|" item of the last field contains ":", that item is kept ahead of the
             ' saved items; otherwise the whole last field is replaced. Example: last field "k:X|p"
             ' with answer "c,カテゴリ,p,q" becomes "k:X|p|q|".
             If itemArray(0).IndexOf(":") >= 0 Then
-                strRet &= (delimiter3 & itemArray(0).Trim & "|" & lastData.Trim)
+                strRet &= (delimiter & itemArray(0).Trim & "|" & lastData.Trim)
             Else
-                strRet &= (delimiter3 & lastData.Trim)
+                strRet &= (delimiter & lastData.Trim)
             End If
 
             Return strRet
@@ -418,18 +417,18 @@ Partial Public Class ScriptGUI
             Dim delimiter() As Char = ",".ToCharArray()
 
             '最後のパラメータ以外を書き込み
-            Dim Array1() As String = strData.Split(delimiter)
-            strRet = Array1(0).Trim
+            Dim dataFields() As String = strData.Split(delimiter)
+            strRet = dataFields(0).Trim
             Dim i As Integer
             For i = 1 To 2
-                strRet &= (delimiter & Array1(i).Trim)
+                strRet &= (delimiter & dataFields(i).Trim)
             Next
 
             '最後のパラメータを取得
-            Dim Array2() As String = sline.Split(delimiter, 3)
+            Dim lineFields() As String = sline.Split(delimiter, 3)
             ' An answer line with only name and type leaves field 3 empty instead of failing.
-            If Array2.Length >= 3 Then
-                Dim lastData As String = Array2(2).Replace(",", "|").Trim
+            If lineFields.Length >= 3 Then
+                Dim lastData As String = lineFields(2).Replace(",", "|").Trim
                 strRet &= (delimiter & lastData.Trim)
 
             Else
@@ -437,8 +436,8 @@ Partial Public Class ScriptGUI
             End If
 
             '残りのパラメータを繋げる
-            For i = 4 To Array1.Length - 1
-                strRet &= (delimiter & Array1(i).Trim)
+            For i = 4 To dataFields.Length - 1
+                strRet &= (delimiter & dataFields(i).Trim)
             Next
 
             Return strRet

@@ -40,13 +40,13 @@ Friend Class TabPagePanel
         Dim trimedEle() As String = element.Split(CType(",", Char()), 3)
 
         'メイン項目でさらに分割　　 Label名,フォーマット  (Label名は複数行表記可)
-        Dim trunEle() As String = trimedEle(0).Split(CType("=", Char()), 2)
+        Dim titleParts() As String = trimedEle(0).Split(CType("=", Char()), 2)
 
         ' The element splits at its first two commas into label=title, group text and attributes,
         ' so the attributes keep their own commas. Example: "N=Page1, Count, 整数, 1:10, 5" gives
         ' label "N", tab title "Page1", group text "Count" and attributes "整数, 1:10, 5". Fewer
         ' than two commas, or no "=" in the first field, throws.
-        tabTitle = trunEle(1).Trim
+        tabTitle = titleParts(1).Trim
 
         Me.Name = trimedEle(0)
         ' Starts far outside the visible area; TabItem.initPage sets the real position.
@@ -57,7 +57,7 @@ Friend Class TabPagePanel
         ' initPanel must run before tabpanel is read below. A type key it does not recognise
         ' leaves tabpanel Nothing.
         initPanel(trimedEle(2))
-        elementLabel.Text = trunEle(0)          'メイン項目labelのタイトル（名前）
+        elementLabel.Text = titleParts(0)          'メイン項目labelのタイトル（名前）
         Me.Text = trimedEle(1)                  'Labelテキスト
         Me.Font = New Font(Me.Font.Name, Me.Font.Size, FontStyle.Bold)
 
