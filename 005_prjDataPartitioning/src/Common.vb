@@ -1,9 +1,9 @@
 Module Common
 
 	Public debugMessageFlag As Boolean = False '' デバッグメッセージ出力フラグ
-	Public strMessageboxTiltle As String = "データ分割" '' メッセージボックスのタイトル
+	Public strMessageboxTitle As String = "データ分割" '' メッセージボックスのタイトル
 
-	Public returnDelimier As String = "$$|@+%^-^|$$"
+	Public returnDelimiter As String = "$$|@+%^-^|$$"
 
 	'' AllStructure表示の拡張
 	Public KeywordPrefix As String = "||$%^@+-%^$||"
@@ -72,7 +72,7 @@ Module Common
 			Return True
 
 		Catch ex As Exception
-			System.Windows.Forms.MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod.ToString() & vbCr & ex.Message, strMessageboxTiltle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+			System.Windows.Forms.MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod.ToString() & vbCr & ex.Message, strMessageboxTitle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 			Return False
 		End Try
 	End Function
@@ -117,7 +117,7 @@ Module Common
 			End If
 
 		Catch ex As Exception
-			System.Windows.Forms.MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod.ToString() & vbCr & ex.Message, strMessageboxTiltle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+			System.Windows.Forms.MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod.ToString() & vbCr & ex.Message, strMessageboxTitle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 			Return False
 		End Try
 	End Function

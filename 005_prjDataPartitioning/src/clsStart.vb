@@ -41,7 +41,7 @@ Public Class clsStart
 
         Catch ex As Exception
             ' Errors are shown, not rethrown, so the host gets only the default return value.
-            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -58,7 +58,7 @@ Public Class clsStart
             getOutputInfo = m_nOutput
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
@@ -74,7 +74,7 @@ Public Class clsStart
             getInputInfo = m_nInput
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
@@ -85,7 +85,7 @@ Public Class clsStart
             loadObject = theForm.loadObject(vmsObj)
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
@@ -97,7 +97,7 @@ Public Class clsStart
             ' True means only that the dialog closed; its result is not checked.
             show = True
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
@@ -107,7 +107,7 @@ Public Class clsStart
             ' box.
             run = theForm.run()
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
@@ -115,7 +115,7 @@ Public Class clsStart
         Try
             paramFormCancelIsPushed = m_paramFormCancelIsPushed
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString & "/" & Reflection.MethodBase.GetCurrentMethod.ToString & vbCr & ex.Message, strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 End Class

@@ -58,7 +58,7 @@ Public Class frmMain
             InitializeComponent()
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -99,7 +99,7 @@ Public Class frmMain
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
             loadObject = False
 
         End Try
@@ -209,7 +209,7 @@ Public Class frmMain
             result = m_vmsObj.getDataSheetSize(idx, nCol, nRow)
 
             If result = False Then
-                MessageBox.Show("loadObject getDataSheetSize error", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("loadObject getDataSheetSize error", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 loadInfo = False
                 Exit Function
             End If
@@ -303,7 +303,7 @@ Public Class frmMain
                             myMsg(3) = vbCr
                             myMsg(4) = ex.Message
 
-                            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4) & vbCr & "(抽出条件行)", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4) & vbCr & "(抽出条件行)", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
 
@@ -343,7 +343,7 @@ Public Class frmMain
                                     myMsg(3) = vbCr
                                     myMsg(4) = ex.Message
 
-                                    MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4) & vbCr & "(文字列項目行)", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                    MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4) & vbCr & "(文字列項目行)", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                                 End Try
 
@@ -388,7 +388,7 @@ Public Class frmMain
             myMsg(3) = vbCr
             myMsg(4) = ex.Message
 
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             loadInfo = False
 
@@ -533,7 +533,7 @@ Exit_Kadg_For1:
             myMsg(3) = vbCr
             myMsg(4) = ex.Message
 
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             makeInfo = False
 
@@ -557,7 +557,7 @@ Exit_Kadg_For1:
             End If
 
             Dim systemTemp As String = m_vmsObj.systemTemp
-            systemTemp = seperatorFullPath(systemTemp, "/")
+            systemTemp = separatorFullPath(systemTemp, "/")
 
             If systemTemp.Substring(systemTemp.Length - 1, 1) <> "/" Then
                 systemTemp = systemTemp & "/"
@@ -593,7 +593,7 @@ Exit_Kadg_For1:
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             MakeScriptFile = ""
 
@@ -639,11 +639,11 @@ Exit_Kadg_For1:
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
-    Private Function GetOututPath(ByVal strInputFile As String) As String
+    Private Function GetOutputPath(ByVal strInputFile As String) As String
         Dim separator() As String
         Dim i As Integer
         Dim strTmpPath As String
@@ -655,13 +655,13 @@ Exit_Kadg_For1:
             separator = strTmpPath.Split("\"c)
             strOutPath = strTmpPath.Substring(0, strTmpPath.Length - separator(separator.Length - 1).Length)
 
-            GetOututPath = strOutPath
+            GetOutputPath = strOutPath
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-            GetOututPath = ""
+            GetOutputPath = ""
 
         End Try
     End Function
@@ -669,7 +669,7 @@ Exit_Kadg_For1:
     ''' Replaces every backslash (code 92) with sep, so "a\b\c" with "/" gives "a/b/c". Returns ""
     ''' on error.
     ''' </summary>
-    Public Function seperatorFullPath(ByRef fPath As String, ByVal sep As String) As String
+    Public Function separatorFullPath(ByRef fPath As String, ByVal sep As String) As String
         Dim tmpPath As String
         Dim i As Int16
 
@@ -683,13 +683,13 @@ Exit_Kadg_For1:
                 End If
             Next i
 
-            seperatorFullPath = tmpPath
+            separatorFullPath = tmpPath
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-            seperatorFullPath = ""
+            separatorFullPath = ""
 
         End Try
     End Function
@@ -712,12 +712,11 @@ Exit_Kadg_For1:
             e.Layout.Bands(1).Columns(debugStr).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
     Private Function GetRonliEnzanValueList() As Infragistics.Win.ValueList
-        Dim Vel As Infragistics.Win.ValueListItem
 
 
         If ronliEnzanList IsNot Nothing Then
@@ -736,7 +735,7 @@ Exit_Kadg_For1:
             GetRonliEnzanValueList = ronliEnzanList
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             GetRonliEnzanValueList = Nothing
 
@@ -747,7 +746,6 @@ Exit_Kadg_For1:
     ''' expression, and the display texts are full-width symbols.
     ''' </summary>
     Private Function GetKankeiEnzanValueList() As Infragistics.Win.ValueList
-        Dim Vel As Infragistics.Win.ValueListItem
 
         If kankeiEnzanList IsNot Nothing Then
             GetKankeiEnzanValueList = Me.kankeiEnzanList
@@ -773,7 +771,7 @@ Exit_Kadg_For1:
             GetKankeiEnzanValueList = kankeiEnzanList
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             GetKankeiEnzanValueList = Nothing
 
@@ -787,7 +785,6 @@ Exit_Kadg_For1:
     ''' colNames(nCol).
     ''' </summary>
     Private Function GetDataItemsValueList() As Infragistics.Win.ValueList
-        Dim Vel As Infragistics.Win.ValueListItem
         Dim i As Integer
 
         If dataItemsList IsNot Nothing Then
@@ -811,7 +808,7 @@ Exit_Kadg_For1:
             GetDataItemsValueList = dataItemsList
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             GetDataItemsValueList = Nothing
 
@@ -832,7 +829,7 @@ Exit_Kadg_For1:
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -870,7 +867,7 @@ Exit_Kadg_For1:
             End If
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -884,7 +881,7 @@ Exit_Kadg_For1:
         Try
 
             If Me.ultGrid.ActiveRow Is Nothing Then
-                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
             dataRow = Me.ultGrid.ActiveRow
@@ -895,20 +892,20 @@ Exit_Kadg_For1:
             ElseIf dataRow.Band.Key = "BandGroup" Then
                 dataRow = Me.ultGrid.ActiveRow
             Else
-                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
             dataRowIndex = dataRow.Index
 
-            If MessageBox.Show("削除してよろしいですか？", Common.strMessageboxTiltle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            If MessageBox.Show("削除してよろしいですか？", Common.strMessageboxTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 ' Removes by the grid row's index, so the grid and the data source must list
                 ' groups in the same order.
                 Me.ultDataSource.Rows.RemoveAt(dataRowIndex)
             End If
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Public Sub AddCondition()
@@ -922,7 +919,7 @@ Exit_Kadg_For1:
             ' user must pick one, and with none nothing happens.
             If Me.ultGrid.ActiveRow Is Nothing Then
                 If Me.ultGrid.Rows.Count > 1 Then
-                    MessageBox.Show("グループを選択してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("グループを選択してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 ElseIf Me.ultGrid.Rows.Count = 1 Then
                     Me.ultGrid.Rows(0).Activate()
@@ -940,7 +937,7 @@ Exit_Kadg_For1:
             ElseIf dataRow.Band.Key = "BandGroup" Then
                 dataRow = Me.ultGrid.ActiveRow
             Else
-                MessageBox.Show("グループを選択してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("グループを選択してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -964,7 +961,7 @@ Exit_Kadg_For1:
             ColNameSimulation(cellItem)
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -975,7 +972,7 @@ Exit_Kadg_For1:
         Dim currentRowIndex As Integer, ultRowParent As UltraGridRow, ultRowCurrent As UltraGridRow
         Try
             If Me.ultGrid.ActiveRow Is Nothing Then
-                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
@@ -988,19 +985,19 @@ Exit_Kadg_For1:
                 ultRowParent = Me.ultGrid.ActiveRow.ParentRow
                 currentRowIndex = Me.ultGrid.ActiveRow.Index
             Else
-                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("削除対象を選択してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
 
             Dim selRowIndex As Integer = ultRowParent.Index
 
-            If MessageBox.Show("削除してよろしいですか？", Common.strMessageboxTiltle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            If MessageBox.Show("削除してよろしいですか？", Common.strMessageboxTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 myDataRows = Me.ultDataSource.Rows(selRowIndex).GetChildRows(0)
                 myDataRows.RemoveAt(currentRowIndex)
             End If
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -1021,14 +1018,14 @@ Exit_Kadg_For1:
             ' Deleting every row of one collection is refused, so at least one group, and one
             ' condition per group, remains.
             If e.Rows.Length = e.Rows(0).ParentCollection.Count Then
-                MessageBox.Show("結果または条件は、少なくでも一つ以上を残してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("結果または条件は、少なくでも一つ以上を残してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 e.Cancel = True
 
                 Exit Sub
 
             End If
 
-            result = MessageBox.Show("削除してもよろしいでしょうか？", Common.strMessageboxTiltle, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            result = MessageBox.Show("削除してもよろしいでしょうか？", Common.strMessageboxTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
             If result = DialogResult.No Then
                 e.Cancel = True
@@ -1037,7 +1034,7 @@ Exit_Kadg_For1:
             Exit Sub
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -1059,7 +1056,7 @@ Exit_Kadg_For1:
             Next
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -1078,7 +1075,7 @@ Exit_Kadg_For1:
             Next
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -1259,7 +1256,7 @@ Exit_Kadg_For1:
                 ' median, 0.75 quantile, maximum, mean. On failure the array is zeroed and all six
                 ' cells show 0.0.
                 If m_vmsObj.getRangeInfo(idx, ColIdx, OneDimDbl) = False Then
-                    MessageBox.Show("vmsObj.getRangeInfoの呼び出しは失敗でした。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show("vmsObj.getRangeInfoの呼び出しは失敗でした。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     For iIdx = 0 To OneDimDbl.Length - 1
                         OneDimDbl(iIdx) = 0
                     Next
@@ -1322,7 +1319,7 @@ Exit_Kadg_For1:
             End If
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -1339,7 +1336,7 @@ Exit_Kadg_For1:
             Dim ultChildBand As UltraGridChildBand
             Dim ultRow As UltraGridRow
 
-            Dim cellSelcted As Boolean
+            Dim lastCellChecked As Boolean
 
             Dim cellSelected As Boolean
 
@@ -1392,11 +1389,11 @@ Exit_Kadg_For1:
                     ' Every row between the anchor and the clicked row takes the anchor's checkbox
                     ' state. The indexes refer to the detail rows of one condition, which
                     ' MouseDown guarantees.
-                    cellSelcted = CBool(lastCell.Value)
+                    lastCellChecked = CBool(lastCell.Value)
 
                     For i = startIndex To endIndex
 
-                        ultChildBand.Rows.Item(i).Cells("選択").Value = cellSelcted
+                        ultChildBand.Rows.Item(i).Cells("選択").Value = lastCellChecked
                     Next
 
                     ' The clicked cell becomes the new anchor and the current cell is consumed, so
@@ -1460,7 +1457,7 @@ Exit_Kadg_For1:
                 myMsg(3) = vbCr
                 myMsg(4) = ex.Message
 
-                MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             End Try
 
@@ -1498,7 +1495,7 @@ Exit_Kadg_For1:
             End If
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -1518,7 +1515,7 @@ Exit_Kadg_For1:
             Me.Close()
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -1536,7 +1533,7 @@ Exit_Kadg_For1:
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
             colNameIndex = -2
 
         End Try
@@ -1549,7 +1546,7 @@ Exit_Kadg_For1:
             Common.m_paramFormCancelIsPushed = True
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -1558,7 +1555,7 @@ Exit_Kadg_For1:
             Me.Close()
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -1566,7 +1563,7 @@ Exit_Kadg_For1:
     Private Sub frmSetup_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         Try
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -1587,7 +1584,7 @@ Exit_Kadg_For1:
             Call ultGrid_AfterCellListCloseUp(Nothing, args)
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
@@ -1627,7 +1624,7 @@ Exit_Kadg_For1:
             Me.txtScript.Text = ""
 
             If (ultDataSource.Rows.Count <= 0) Then
-                MessageBox.Show("分割結果はありません。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("分割結果はありません。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End If
 
@@ -1654,7 +1651,7 @@ Exit_Kadg_For1:
                 ' A group's result name and NOT name must differ.
                 If ((tmpStr00 = tmpStr01) And (tmpStr01 <> "")) Then
                     Me.ultGrid.Rows(mainDataRow.Index).Cells("結果名").Activate()
-                    MessageBox.Show("結果名「" & tmpStr00 & "」は重複しています。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show("結果名「" & tmpStr00 & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     ScriptMaker = False
                     Exit Function
@@ -1677,7 +1674,7 @@ Exit_Kadg_For1:
 
                         Me.ultGrid.Rows(mainDataRow.Index).Cells("結果名").Activate()
 
-                        MessageBox.Show("結果名「" & tmpStr00 & "」は重複しています。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("結果名「" & tmpStr00 & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
                         ScriptMaker = False
@@ -1686,7 +1683,7 @@ Exit_Kadg_For1:
 
                         Me.ultGrid.Rows(mainDataRow.Index).Cells("NOT結果名").Activate()
 
-                        MessageBox.Show("結果名「" & tmpStr01 & "」は重複しています。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("結果名「" & tmpStr01 & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
                         ScriptMaker = False
@@ -1701,9 +1698,9 @@ Exit_Kadg_For1:
                     ' An empty result name fails the same file-name check but gets a prompt asking
                     ' for a name instead.
                     If (tmpStr00.Length > 0) Then
-                        MessageBox.Show("結果名「" & tmpStr00 & "」は正しくないです。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("結果名「" & tmpStr00 & "」は正しくないです。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
-                        MessageBox.Show("結果名を入力してください。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("結果名を入力してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                     ScriptMaker = False
                     Exit Function
@@ -1713,7 +1710,7 @@ Exit_Kadg_For1:
                     If Not Common.IsGoodFileName(tmpStr01) Then
 
                         Me.ultGrid.Rows(mainDataRow.Index).Cells("NOT結果名").Activate()
-                        MessageBox.Show("NOT結果名「" & tmpStr01 & "」は正しくないです。", Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("NOT結果名「" & tmpStr01 & "」は正しくないです。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         ScriptMaker = False
                         Exit Function
                     End If
@@ -1723,7 +1720,7 @@ Exit_Kadg_For1:
             ScriptMaker = True
 
         Catch ex As Exception
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             ScriptMaker = False
         End Try
@@ -1735,15 +1732,13 @@ Exit_Kadg_For1:
     ''' </summary>
     Public Function GetScriptStatement4Group(ByVal dataRowParent As UltraDataRow) As Boolean
         Dim myDataRows As UltraDataRowsCollection
-        Dim mainScritPatt As String
+        Dim mainScriptPattern As String
         Dim msg, whereStr As String
         Dim i As Integer
         Dim mainDataRow As UltraDataRow, sonDataRow As UltraDataRow
-        Dim andOr(), condStr() As String, consdDefine4Str() As String
+        Dim andOr(), condStr() As String, condDefine4Str() As String
         Dim infoMsg As String
         Dim Str4Msg As String
-        Dim confirmaAns As DialogResult
-        Dim colsonChar As Char
         Dim outStr As String
         Dim tmpStr01 As String
 
@@ -1757,14 +1752,14 @@ Exit_Kadg_For1:
             ' A group needs at least one condition.
             If (myDataRows.Count < 1) Then
                 Me.ultGrid.Rows(dataRowParent.Index).Cells("結果名").Activate()
-                MessageBox.Show(CStr("「" + dataRowParent("結果名") + "」には、抽出条件はありません。"), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(CStr("「" + dataRowParent("結果名") + "」には、抽出条件はありません。"), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GetScriptStatement4Group = False
                 Exit Function
             End If
 
             ReDim condStr(myDataRows.Count)
             ReDim andOr(myDataRows.Count)
-            ReDim consdDefine4Str(myDataRows.Count)
+            ReDim condDefine4Str(myDataRows.Count)
 
             ' The first condition's join is cleared before building, so whatever text it held
             ' never reaches the script.
@@ -1773,10 +1768,10 @@ Exit_Kadg_For1:
             For i = 0 To myDataRows.Count - 1
                 sonDataRow = myDataRows(i)
 
-                If GetScriptStatement4Condition(sonDataRow, consdDefine4Str(i), condStr(i), andOr(i)) = False Then
+                If GetScriptStatement4Condition(sonDataRow, condDefine4Str(i), condStr(i), andOr(i)) = False Then
                     Me.ultGrid.Rows(sonDataRow.ParentRow.Index).ChildBands(0).Rows(sonDataRow.Index).Cells("対象").Activate()
 
-                    MessageBox.Show(CStr("「" + dataRowParent("結果名") + "」では、抽出条件の設定は正しくありません。"), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(CStr("「" + dataRowParent("結果名") + "」では、抽出条件の設定は正しくありません。"), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     GetScriptStatement4Group = False
                     Exit Function
@@ -1787,7 +1782,7 @@ Exit_Kadg_For1:
                 If (i >= 1) And Trim(andOr(i)) = "" Then
                     Me.ultGrid.Rows(sonDataRow.ParentRow.Index).ChildBands(0).Rows(sonDataRow.Index).Cells("条件結合").Activate()
 
-                    MessageBox.Show(CStr("「" + dataRowParent("結果名") + "」では、抽出条件の設定は正しくありません。"), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(CStr("「" + dataRowParent("結果名") + "」では、抽出条件の設定は正しくありません。"), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     GetScriptStatement4Group = False
                     Exit Function
@@ -1801,27 +1796,27 @@ Exit_Kadg_For1:
             Str4Msg = ""
 
             For i = 0 To myDataRows.Count - 1
-                If consdDefine4Str(i) <> "" Then
-                    Str4Msg = Str4Msg & consdDefine4Str(i) & vbCrLf
+                If condDefine4Str(i) <> "" Then
+                    Str4Msg = Str4Msg & condDefine4Str(i) & vbCrLf
                 End If
             Next
 
-            mainScritPatt = ""
+            mainScriptPattern = ""
             ' Blank expressions are skipped, and the first non-blank one is written without its
             ' join. With a numeric first condition and a string second one, the output is: pat2 =
             ' { "A", "B" }; then res = sel (  table( "age" ) > 30 and belong( table( "kind" ),
             ' pat2 ), table );
             For i = 0 To myDataRows.Count - 1
                 If (Trim(condStr(i)) <> "") Then
-                    If (mainScritPatt = "") Then
-                        mainScritPatt = condStr(i)
+                    If (mainScriptPattern = "") Then
+                        mainScriptPattern = condStr(i)
                     Else
-                        mainScritPatt = mainScritPatt & andOr(i) & condStr(i)
+                        mainScriptPattern = mainScriptPattern & andOr(i) & condStr(i)
                     End If
                 End If
             Next
 
-            If (mainScritPatt <> "") Then
+            If (mainScriptPattern <> "") Then
 
                 ' Spaces are removed from the name and written back into the row. makeInfo saves
                 ' the settings after ScriptMaker, so the saved info and the output names carry the
@@ -1830,7 +1825,7 @@ Exit_Kadg_For1:
 
                 dataRowParent("結果名") = tmpStr01
 
-                Str4Msg = Str4Msg & dataRowParent("結果名").ToString.Trim & " = sel ( " & mainScritPatt & ", table );" + vbCrLf
+                Str4Msg = Str4Msg & dataRowParent("結果名").ToString.Trim & " = sel ( " & mainScriptPattern & ", table );" + vbCrLf
 
                 ' A NOT name that cannot be read is treated as empty, which leaves the complement
                 ' statement out.
@@ -1848,7 +1843,7 @@ Exit_Kadg_For1:
 
                     ' The NOT result selects the complement of the same expression, e.g. rest =
                     ' sel ( not ( ... ), table );
-                    Str4Msg = Str4Msg & dataRowParent("NOT結果名").ToString.Trim & " = sel ( not ( " & mainScritPatt & " ), table );" & vbCrLf
+                    Str4Msg = Str4Msg & dataRowParent("NOT結果名").ToString.Trim & " = sel ( not ( " & mainScriptPattern & " ), table );" & vbCrLf
 
                 End If
 
@@ -1871,7 +1866,7 @@ Exit_Kadg_For1:
             myMsg(3) = vbCr
             myMsg(4) = ex.Message
 
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
             GetScriptStatement4Group = False
@@ -1968,7 +1963,7 @@ Exit_Kadg_For1:
             myMsg(3) = vbCr
             myMsg(4) = ex.Message
 
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
             GetScriptStatement4Condition = False
@@ -1984,24 +1979,24 @@ Exit_Kadg_For1:
     ''' copying; in the detail band it tracks the anchor for Shift-click ranges.
     ''' </summary>
     Private Sub ultGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ultGrid.MouseDown
-        Dim UyUIE As Infragistics.Win.UIElement
+        Dim mouseElement As Infragistics.Win.UIElement
         Dim ultCell As UltraGridCell
         Dim ultGridColumn As UltraGridColumn
         Dim shiftState As Int16
         Dim strValue As String
 
         Try
-            UyUIE = Me.ultGrid.DisplayLayout.UIElement.ElementFromPoint(New System.Drawing.Point(e.X, e.Y))
+            mouseElement = Me.ultGrid.DisplayLayout.UIElement.ElementFromPoint(New System.Drawing.Point(e.X, e.Y))
 
             ' Outside any grid element the context menu is removed.
-            If UyUIE Is Nothing Then
+            If mouseElement Is Nothing Then
                 Me.ultGrid.ContextMenuStrip = Nothing
                 Me.ultGrid.Update()
                 Exit Sub
             End If
 
             'セルの取得
-            ultCell = CType(UyUIE.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridCell)), Infragistics.Win.UltraWinGrid.UltraGridCell)
+            ultCell = CType(mouseElement.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridCell)), Infragistics.Win.UltraWinGrid.UltraGridCell)
             If ultCell Is Nothing = False Then
                 If ultCell.Row.Band.Key = "BandCondition" Then
                     ' Any click in the condition band drops a pending Shift-click anchor.
@@ -2100,7 +2095,7 @@ Exit_Kadg_For1:
             End If
 
             '列の取得
-            ultGridColumn = CType(UyUIE.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridColumn)), Infragistics.Win.UltraWinGrid.UltraGridColumn)
+            ultGridColumn = CType(mouseElement.GetContext(GetType(Infragistics.Win.UltraWinGrid.UltraGridColumn)), Infragistics.Win.UltraWinGrid.UltraGridColumn)
             If ultGridColumn Is Nothing = True Then
                 Me.ultGrid.ContextMenuStrip = Nothing
             End If
@@ -2109,7 +2104,7 @@ Exit_Kadg_For1:
 
         Catch ex As Exception
 
-            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -2189,7 +2184,7 @@ Exit_Kadg_For1:
             myMsg(3) = vbCr
             myMsg(4) = ex.Message
 
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -2218,7 +2213,7 @@ Exit_Kadg_For1:
             myMsg(3) = vbCr
             myMsg(4) = ex.Message
 
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTiltle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
