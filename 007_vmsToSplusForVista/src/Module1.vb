@@ -3,7 +3,7 @@ Module Module1
     Private statusF, exeF, parmF As String
     Public stopF As String
     Private ansF As String
-    Private isRuning As Boolean
+    Private isRunning As Boolean
 
     Private Const WM_CLOSE As Short = &H10S
     Private Const WM_KEYDOWN As Short = &H100S
@@ -19,31 +19,31 @@ Module Module1
 
     <STAThread()> _
     Public Sub Main()
-        Dim ansF As String
-        Dim core, data As Object
+        Dim splusCommand As String
+        Dim splus, data As Object
         Console.WriteLine("SPLUS登録中......")
         Try
             ' CreateObject throws if the ProgID is not registered; the catch maps that to Nothing
             ' so the missing-package branch runs.
-            core = CreateObject("S-PLUS.Application")
+            splus = CreateObject("S-PLUS.Application")
         Catch ex As Exception
-            core = Nothing
+            splus = Nothing
         End Try
-        If core Is Nothing Then
+        If splus Is Nothing Then
             Console.WriteLine("S-PLUSがインストールされていません.")
             ' Keeps the message readable before the console exits.
             System.Threading.Thread.Sleep(1500)
         Else
-            ansF = "foo <- data.frame(a=1:5, b=sin(1:5));"
-            core.executeString(ansF)
-            data = core.GetObject("DataFrame", "foo")
+            splusCommand = "foo <- data.frame(a=1:5, b=sin(1:5));"
+            splus.executeString(splusCommand)
+            data = splus.GetObject("DataFrame", "foo")
             data = Nothing
-            ansF = "guiRemove(""Report"",name=""Report1"")"
-            core.executeString(ansF)
+            splusCommand = "guiRemove(""Report"",name=""Report1"")"
+            splus.executeString(splusCommand)
             Console.WriteLine("SPLUS 終了処理中......")
             ' Dropping the reference and forcing a collection with pending finalizers lets the COM
             ' wrapper release the automation object before the window is asked to close.
-            core = Nothing
+            splus = Nothing
             GC.Collect()
             GC.WaitForPendingFinalizers()
             closeSPLUS()
@@ -52,17 +52,17 @@ Module Module1
 
 
     Public Sub closeSPLUS()
-        Dim WindowClass, WindowType As String
-        Dim hWindow, esc, wsr As Integer
+        Dim WindowClass, WindowTitle As String
+        Dim hWindow As Integer
 
         WindowClass = "SPlus40MainWindowClass"
-        WindowType = Nothing
+        WindowTitle = Nothing
         ' A Nothing title matches any window of this class; zero means none was found.
-        hWindow = FindWindow(WindowClass, WindowType)
+        hWindow = FindWindow(WindowClass, WindowTitle)
 
 
         ' PostMessage queues the close and returns without waiting for it.
-        esc = PostMessage(hWindow, WM_CLOSE, 1, 1)
+        PostMessage(hWindow, WM_CLOSE, 1, 1)
         ' A window handle cannot be waited on, so the wait lasts while the window still exists.
         Do While IsWindow(hWindow) <> 0
             System.Threading.Thread.Sleep(100)
