@@ -105,7 +105,6 @@ namespace VMSReport
                         string s = o.ToString();
                         sw.WriteLine(s);
                     }
-                    string lastMessage = msgArray[msgArray.Count - 1].ToString();
 
                     sw.Close();
                     fileStream.Close();

@@ -1439,7 +1439,7 @@ namespace VMSReport
             string[] confList;
             string resultData;
             string strPrefix;
-            string tempString;
+            string keyFolder;
             int i;
 
             try
@@ -1455,7 +1455,7 @@ namespace VMSReport
                     resultData = resultData + pathList[i] + "\\";
                 }
 
-                tempString = resultData;
+                keyFolder = resultData;
 
                 // 基本情報を配列に分解
                 lines = baseInfo.Split('\n');
@@ -1484,24 +1484,24 @@ namespace VMSReport
                     // "Label" + KeywordPrefix + "C:\d\in.csv" becomes "Label" + KeywordPrefix +
                     // "a.module\in.csv". With a root-level key only the file name is left, e.g.
                     // "y.txt".
-                    if (strPrefix == "" && tempString == "")
+                    if (strPrefix == "" && keyFolder == "")
                     {
                         resultData = resultData + pathList[pathList.Length - 1] + "\n";
                     }
 
-                    else if (strPrefix == "" && tempString != "")
+                    else if (strPrefix == "" && keyFolder != "")
                     {
-                        resultData = resultData + tempString + pathList[pathList.Length - 1] + "\n";
+                        resultData = resultData + keyFolder + pathList[pathList.Length - 1] + "\n";
                     }
 
-                    else if (strPrefix != "" && tempString == "")
+                    else if (strPrefix != "" && keyFolder == "")
                     {
                         resultData = resultData + strPrefix + Constants.KeywordPrefix + pathList[pathList.Length - 1] + "\n";
                     }
 
-                    else if (strPrefix != "" && tempString != "")
+                    else if (strPrefix != "" && keyFolder != "")
                     {
-                        resultData = resultData + strPrefix + Constants.KeywordPrefix + tempString + pathList[pathList.Length - 1] + "\n";
+                        resultData = resultData + strPrefix + Constants.KeywordPrefix + keyFolder + pathList[pathList.Length - 1] + "\n";
                     }
 
                     else

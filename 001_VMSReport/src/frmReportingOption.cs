@@ -58,7 +58,7 @@ namespace VMSReport
 		//環境設定ファイルから受け取った情報
 		private string m_systemRoot;
 		/// <summary>
-		/// Also the folder in which btｎHelp_Click looks for the help file.
+		/// Also the folder in which btnHelp_Click looks for the help file.
 		/// </summary>
 		private string m_systemCmd;
 		private string m_systemIcon;
@@ -120,7 +120,7 @@ namespace VMSReport
         private TextBox txtReportDetailBase;
         private Button btnShiftDetail;
         private SplitContainer splitContainer1;
-        private Button btｎHelp;
+        private Button btnHelp;
 		/// <summary>
 		/// Anchor row for the shift-click range fill in gridIcon_CellMouseClick; -1 means no click
 		/// has been recorded yet.
@@ -185,7 +185,7 @@ namespace VMSReport
             this.txtReportDetailBase = new System.Windows.Forms.TextBox();
             this.btnShiftDetail = new System.Windows.Forms.Button();
             this.splitContainer1 = new System.Windows.Forms.SplitContainer();
-            this.btｎHelp = new System.Windows.Forms.Button();
+            this.btnHelp = new System.Windows.Forms.Button();
             ((System.ComponentModel.ISupportInitialize)(this.gridIcon)).BeginInit();
             this.splitContainer1.Panel1.SuspendLayout();
             this.splitContainer1.Panel2.SuspendLayout();
@@ -413,7 +413,7 @@ namespace VMSReport
             this.splitContainer1.Name = "splitContainer1";
             this.splitContainer1.Orientation = System.Windows.Forms.Orientation.Horizontal;
             // splitContainer1.Panel1
-            this.splitContainer1.Panel1.Controls.Add(this.btｎHelp);
+            this.splitContainer1.Panel1.Controls.Add(this.btnHelp);
             this.splitContainer1.Panel1.Controls.Add(this.txtReportTitle);
             this.splitContainer1.Panel1.Controls.Add(this.btnShiftDetail);
             this.splitContainer1.Panel1.Controls.Add(this.label2);
@@ -434,15 +434,15 @@ namespace VMSReport
             this.splitContainer1.Size = new System.Drawing.Size(826, 527);
             this.splitContainer1.SplitterDistance = 172;
             this.splitContainer1.TabIndex = 27;
-            // btｎHelp
-            this.btｎHelp.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Right)));
-            this.btｎHelp.Location = new System.Drawing.Point(737, 3);
-            this.btｎHelp.Name = "btｎHelp";
-            this.btｎHelp.Size = new System.Drawing.Size(75, 23);
-            this.btｎHelp.TabIndex = 27;
-            this.btｎHelp.Text = "ヘルプ";
-            this.btｎHelp.UseVisualStyleBackColor = true;
-            this.btｎHelp.Click += new System.EventHandler(this.btｎHelp_Click);
+            // btnHelp
+            this.btnHelp.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Right)));
+            this.btnHelp.Location = new System.Drawing.Point(737, 3);
+            this.btnHelp.Name = "btnHelp";
+            this.btnHelp.Size = new System.Drawing.Size(75, 23);
+            this.btnHelp.TabIndex = 27;
+            this.btnHelp.Text = "ヘルプ";
+            this.btnHelp.UseVisualStyleBackColor = true;
+            this.btnHelp.Click += new System.EventHandler(this.btnHelp_Click);
             // frmReportingOption
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 12F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
@@ -716,10 +716,9 @@ namespace VMSReport
 				if( aReader.IconInfoList.Length>0){
 					this.gridIcon.Rows.Add(aReader.IconInfoList.Length);
 					for( int i=0; i<aReader.IconInfoList.Length;i++){
-						gridIcon[this.clnKey.Index,i].Value = aReader.IconInfoList[i].ToString().Trim();
+						gridIcon[this.clnKey.Index,i].Value = aReader.IconInfoList[i].Trim();
 					}
 				}
-				Random r = new Random();
 				// One buffer is reused for all rows and sized to the column count of 14, which
 				// covers the indexes 1 to 13 read below.
 				string[] aContents = new string[gridIcon.ColumnCount];
@@ -938,10 +937,10 @@ namespace VMSReport
 					return;
 				}
 				//一覧画面に表示
-				bool displayRect=false;
+				bool cutOverflow=false;
 				// Cell rectangle in grid coordinates; false asks for the whole cell even where it
 				// is scrolled partly out of view.
-				Rectangle r = this.gridIcon.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, displayRect);
+				Rectangle r = this.gridIcon.GetCellDisplayRectangle(e.ColumnIndex, e.RowIndex, cutOverflow);
 
 				// The popup gets this form plus the current cell's row and column.
 				frmReportingDetail frm = new frmReportingDetail(this, gridIcon.CurrentCell.RowIndex, gridIcon.CurrentCell.ColumnIndex);
@@ -1122,7 +1121,7 @@ namespace VMSReport
 			if( this.gridIcon.CurrentCell != null && this.gridIcon.CurrentCell.OwningColumn.Index == this.clnMaxRows.Index ){
 				// Backspace passes, and any other character outside '0' to '9' is dropped, so
 				// commas and minus signs cannot be typed.
-				if( e.KeyChar==8 ){
+				if( e.KeyChar==(char)Keys.Back ){
 					//バックスペース(8)
 					e.Handled = false;
 				} else if( e.KeyChar<'0' || e.KeyChar>'9' ){
@@ -1303,9 +1302,9 @@ namespace VMSReport
 			}
 
 			if( e.ColumnIndex==clnGraphDisplay.Index){
-				int iKeyPressCount;
-				string aPath;
-				string strWorkDataPath;
+				int fileIndex;
+				string strGraphBase;
+				string strGraphDisplay;
 				
 				gridIcon[e.ColumnIndex, e.RowIndex].Selected = true;
 				
@@ -1321,21 +1320,21 @@ namespace VMSReport
 					return;
 				}
 
-				aPath = Convert.ToString(gridIcon[clnGraphBase.Index,e.RowIndex].Value).Trim();
-				strWorkDataPath = Convert.ToString(gridIcon[e.ColumnIndex,e.RowIndex].Value).Trim();
+				strGraphBase = Convert.ToString(gridIcon[clnGraphBase.Index,e.RowIndex].Value).Trim();
+				strGraphDisplay = Convert.ToString(gridIcon[e.ColumnIndex,e.RowIndex].Value).Trim();
 
-				for( iKeyPressCount=0;iKeyPressCount<aDialog.FileNames.Length;iKeyPressCount++){
+				for( fileIndex=0;fileIndex<aDialog.FileNames.Length;fileIndex++){
 
 					// Each file is added to the display list and also to the base list, where it
 					// is joined to itself by Constants.KeywordPrefix, one entry per line.
-					aPath = aPath + "\n" + aDialog.FileNames[iKeyPressCount] + Constants.KeywordPrefix + aDialog.FileNames[iKeyPressCount];
-					strWorkDataPath = strWorkDataPath + "\n" + aDialog.FileNames[iKeyPressCount];
+					strGraphBase = strGraphBase + "\n" + aDialog.FileNames[fileIndex] + Constants.KeywordPrefix + aDialog.FileNames[fileIndex];
+					strGraphDisplay = strGraphDisplay + "\n" + aDialog.FileNames[fileIndex];
 
 				}
 				// Trim drops the leading newline when a list started empty, e.g. "" plus
 				// "\nC:\a.png" leaves "C:\a.png".
-				gridIcon[clnGraphBase.Index,e.RowIndex].Value = aPath.Trim();
-				gridIcon[e.ColumnIndex,e.RowIndex].Value = strWorkDataPath.Trim();
+				gridIcon[clnGraphBase.Index,e.RowIndex].Value = strGraphBase.Trim();
+				gridIcon[e.ColumnIndex,e.RowIndex].Value = strGraphDisplay.Trim();
 				
 				//セル幅の自動調整
 				gridIcon.AutoResizeColumn(e.ColumnIndex);						//列の幅を自動調整する
@@ -1379,12 +1378,12 @@ namespace VMSReport
 			//レポート作成
 			VMSWriterOfHTML aHTMLWriter;
 			string strReportDir;
-			string strThisExePath;
+			string strLastOutputFile;
 			string strFolderPath;
 
 			// File remembering the last output folder; while m_systemTemp is still empty the path
 			// becomes "\vmsreport_lastoutput.txt" at the root of the current drive.
-			strThisExePath = m_systemTemp + Path.DirectorySeparatorChar + "vmsreport_lastoutput.txt";
+			strLastOutputFile = m_systemTemp + Path.DirectorySeparatorChar + "vmsreport_lastoutput.txt";
 
 			// Fallback start folder, used when the file is missing or unreadable or names a folder
 			// that no longer exists.
@@ -1392,7 +1391,7 @@ namespace VMSReport
 
 			try {
 				// 前回の出力先ファイル読み込み
-				System.IO.FileStream aFileStream = new System.IO.FileStream(strThisExePath, System.IO.FileMode.Open, System.IO.FileAccess.Read);
+				System.IO.FileStream aFileStream = new System.IO.FileStream(strLastOutputFile, System.IO.FileMode.Open, System.IO.FileAccess.Read);
 				// ストリーム読み込み
 				System.IO.StreamReader aStreamReader = new System.IO.StreamReader(aFileStream, Constants.Enc);
 
@@ -1448,8 +1447,8 @@ namespace VMSReport
 			} catch( Exception exc ){
 				// A failing report run is shown and logged, but the folder is still remembered and
 				// the form still closes below.
-				MessageBox.Show(exc.Message.ToString());
-				myLogMessage.WriteLine( exc.Message.ToString() );
+				MessageBox.Show(exc.Message);
+				myLogMessage.WriteLine( exc.Message );
 				myLogMessage.WriteLine( "終了しました。\n" );
 			}
 
@@ -1457,7 +1456,7 @@ namespace VMSReport
 
 				// FileMode.Create replaces the file, so it holds just the latest folder; write
 				// failures are ignored.
-				System.IO.FileStream aFileStream = new System.IO.FileStream(strThisExePath, FileMode.Create, FileAccess.Write);
+				System.IO.FileStream aFileStream = new System.IO.FileStream(strLastOutputFile, FileMode.Create, FileAccess.Write);
 				// ストリーム書き込み
 				System.IO.StreamWriter aStreamWriter = new System.IO.StreamWriter(aFileStream, Constants.Enc);
 
@@ -1544,13 +1543,12 @@ namespace VMSReport
         /// Opens the compiled help file in the folder held by m_systemCmd at topic id "1510"; any
         /// exception is shown in a message box.
         /// </summary>
-        private void btｎHelp_Click(object sender, EventArgs e)
+        private void btnHelp_Click(object sender, EventArgs e)
         {
 	        try{
 
-		        string HTMLCommonFilesPath = this.m_systemCmd;
 				string CHMFilePath;
-				CHMFilePath = HTMLCommonFilesPath + @"\" + "vmstudioHELP.chm";
+				CHMFilePath = this.m_systemCmd + @"\" + "vmstudioHELP.chm";
 
 				Help.ShowHelp( this, CHMFilePath, HelpNavigator.TopicId, "1510" );
 	        }
