@@ -71,7 +71,7 @@ namespace DateProc
         /// <summary>
         /// Week of the month, counted like the week of the year from the 1st of the month.
         /// </summary>
-        public string calcBasicInfoSumMonthOfYear(DateTime dt)
+        public string calcBasicInfoSumWeekOfMonth(DateTime dt)
         {
             int offset = (int)new DateTime(dt.Year, dt.Month, 1).DayOfWeek;
             return ((dt.Day - 1 + offset) / 7 + 1).ToString();
@@ -96,7 +96,7 @@ namespace DateProc
             return end.ToString(format, DateTimeFormatInfo.InvariantInfo);
         }
 
-        public string calcBasicInfoStartOfMonth(DateTime dt, string format)
+        public string calcBasicInfoStartOfNextMonth(DateTime dt, string format)
         {
             return new DateTime(dt.Year, dt.Month, 1).AddMonths(1).ToString(format, DateTimeFormatInfo.InvariantInfo);
         }
@@ -132,19 +132,19 @@ namespace DateProc
         /// <summary>
         /// Completed years, then the completed months and days left over: "years,months,days".
         /// </summary>
-        public string calcPeriodSecondFullYear(DateTime from, DateTime to)
+        public string calcPeriodFullYear(DateTime from, DateTime to)
         {
             int months = fullMonths(from, to);
             return (months / 12) + "," + (months % 12) + "," + (to - from.AddMonths(months)).Days;
         }
 
-        public string calcPeriodSecondFullMonth(DateTime from, DateTime to)
+        public string calcPeriodFullMonth(DateTime from, DateTime to)
         {
             int months = fullMonths(from, to);
             return months + "," + (to - from.AddMonths(months)).Days;
         }
 
-        public string calcPeriodSecondFullWeek(DateTime from, DateTime to)
+        public string calcPeriodFullWeek(DateTime from, DateTime to)
         {
             int days = (to - from).Days;
             return (days / 7) + "," + (days % 7);

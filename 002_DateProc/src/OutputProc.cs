@@ -474,7 +474,7 @@ namespace DateProc
                         }
                         else if (itemIndex == 9)
                         {
-                            str = calcDate.calcBasicInfoSumMonthOfYear(fromDt);
+                            str = calcDate.calcBasicInfoSumWeekOfMonth(fromDt);
                         }
                         else if (itemIndex == 10)
                         {
@@ -507,7 +507,7 @@ namespace DateProc
                             {
                                 strFormat = "yyyy/MM/dd HH:mm:ss";
                             }
-                            str = calcDate.calcBasicInfoStartOfMonth(fromDt, strFormat);
+                            str = calcDate.calcBasicInfoStartOfNextMonth(fromDt, strFormat);
                         }
                         else if (itemIndex == 15)
                         {
@@ -627,15 +627,15 @@ namespace DateProc
                         }
                         else if (itemIndex == 7)
                         {
-                            str = calcDate.calcPeriodSecondFullYear(fromDt, toDt);
+                            str = calcDate.calcPeriodFullYear(fromDt, toDt);
                         }
                         else if (itemIndex == 8)
                         {
-                            str = calcDate.calcPeriodSecondFullMonth(fromDt, toDt);
+                            str = calcDate.calcPeriodFullMonth(fromDt, toDt);
                         }
                         else if (itemIndex == 9)
                         {
-                            str = calcDate.calcPeriodSecondFullWeek(fromDt, toDt);
+                            str = calcDate.calcPeriodFullWeek(fromDt, toDt);
                         }
                         line += str + ",";
                     }
