@@ -90,7 +90,7 @@ namespace FilePermission
         private bool GetWritableByDomainReadOnly(string domainAccount, string fileName)
         {
             //結果表示用
-            bool Writable = false;
+            bool readOnly = false;
 
             if (debugFlag)
             {
@@ -125,12 +125,12 @@ namespace FilePermission
 
                         if (rights == System.Security.AccessControl.FileSystemRights.Read)
                         {
-                            Writable = true;
+                            readOnly = true;
                             break;
                         }
                         else
                         {
-                            Writable = false;
+                            readOnly = false;
                         }
 
                     }
@@ -138,10 +138,10 @@ namespace FilePermission
             }
             catch
             {
-                Writable = false;
+                readOnly = false;
             }
 
-            return Writable;
+            return readOnly;
         }
 
         /// <summary>
