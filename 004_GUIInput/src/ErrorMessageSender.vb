@@ -5,8 +5,8 @@ Imports Infragistics.Win.Misc
 
 Module ErrorMessageSender
     Dim ParentWindow As ScriptGUI
-    Public Sub ErrorMessageSenderInit(ByRef pa As ScriptGUI)
-        ParentWindow = pa
+    Public Sub ErrorMessageSenderInit(ByRef parent As ScriptGUI)
+        ParentWindow = parent
     End Sub
 
     ''' <summary>
@@ -14,12 +14,12 @@ Module ErrorMessageSender
     ''' when every panel passes.
     ''' </summary>
     Public Sub ShowErrorMessage()
-        Dim a As TabItem = CType(ParentWindow.TabControl1.ActiveTab.TabPage, TabItem)
-        a.FormatErrorCheck()
-        If a.FormatCheckState = True Then
+        Dim page As TabItem = CType(ParentWindow.TabControl1.ActiveTab.TabPage, TabItem)
+        page.FormatErrorCheck()
+        If page.FormatCheckState = True Then
             ParentWindow.ErrorLabel.Text = ""
         Else
-            ParentWindow.ErrorLabel.Text = a.FormatErrorMsg
+            ParentWindow.ErrorLabel.Text = page.FormatErrorMsg
         End If
     End Sub
 End Module

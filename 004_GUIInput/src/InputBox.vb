@@ -17,7 +17,7 @@ Friend Class InputBox
     Public Sub New(ByVal width As Integer)
         nameLabel.Visible = False
         nameLabel.Width = 0
-        indexLabel.Width = CType(TabPageItem.panelMargin.labelWidth, Integer)
+        indexLabel.Width = TabPageItem.panelMargin.labelWidth
         indexLabel.TextAlign = ContentAlignment.MiddleRight
         unitLabel.AutoSize = True
         eleBox.Width = width

@@ -132,7 +132,6 @@ Partial Public Class ScriptGUI
     Private Sub showScriptGUItoFile(ByVal sender As Object)
 
         'LineDataを配列に写す
-        Dim List As New ArrayList
         ' With no parameter lines this is an empty array, and the dialog opens with no tabs.
         Dim lineArray(Me.lineData.Count - 1) As String
         Dim i As Integer
@@ -160,7 +159,6 @@ Partial Public Class ScriptGUI
     '******************************************************************************
     Private Sub showScriptGUI(ByVal sender As Object, ByRef data() As String, ByVal dataLength As Integer)
         Dim i As Integer
-        Dim List As New ArrayList
         ' processedData holds the same array the caller passed in, so the values OKBt_Click writes
         ' into it are what showScriptGUItoFile copies back into lineData.
         Me.processedData = data
@@ -175,12 +173,12 @@ Partial Public Class ScriptGUI
             For i = 0 To dataLength - 1
 
                 'パラメータからタイトルを取得
-                Dim strTabTitle As String
+                Dim strElement As String
                 ' Each line is first rewritten with the value saved last time, then parsed into a
                 ' panel.
-                strTabTitle = GetLastValue(data(i))
+                strElement = GetLastValue(data(i))
 
-                panel = New TabPagePanel(strTabTitle)
+                panel = New TabPagePanel(strElement)
                 PanelData.Add(panel)
                 ' The form only grows, to fit the widest panel.
                 If Me.Width < panel.Width Then
@@ -237,7 +235,6 @@ Partial Public Class ScriptGUI
     '　入力： strData:最初のパラメータ
     '******************************************************************************
     Private Function GetLastValue(ByVal strData As String) As String
-        Dim ErrorRet As String = strData
         Dim sr As StreamReader = Nothing
         Dim sline As String
         Dim sArray() As String
@@ -288,8 +285,8 @@ Partial Public Class ScriptGUI
 
                     ' The first answer line whose name and type both match wins. Later duplicates
                     ' are never read.
-                    Dim iRet As Boolean = (sArray(0).Trim = name) And (sArray(1).Trim = type)
-                    If iRet Then
+                    Dim isMatch As Boolean = (sArray(0).Trim = name) And (sArray(1).Trim = type)
+                    If isMatch Then
                         sr.Close()
 
                         'タイトルを基にパラメータを取得
@@ -449,12 +446,12 @@ Partial Public Class ScriptGUI
     Private Sub scriptGUISizeInit()
         Dim ctrW As Integer = (MyBase.Size.Width - FormMargin.left - FormMargin.right)
         Dim ctrH As Integer = (MyBase.Size.Height)
-        Dim ctrY As Integer
+        Dim tabHeight As Integer
 
         ' The tab control height is the form height less two button heights and the bottom margin,
         ' e.g. 400 - 2*32 - 10 = 326. This leaves a row for the buttons 5 px below it.
-        ctrY = ctrH - OKBt.Size.Height * 2 - FormMargin.top - FormMargin.bottom
-        TabControl1.Size = New Size(ctrW, ctrY)
+        tabHeight = ctrH - OKBt.Size.Height * 2 - FormMargin.top - FormMargin.bottom
+        TabControl1.Size = New Size(ctrW, tabHeight)
         ' Docked to the top after sizing, so its width follows the form while the height set above
         ' stays.
         TabControl1.Dock = DockStyle.Top
@@ -583,10 +580,10 @@ Partial Public Class ScriptGUI
 
         Dim ctrW As Integer = (MyBase.Size.Width - FormMargin.left - FormMargin.right)
         Dim ctrH As Integer = (MyBase.Size.Height)
-        Dim ctrY As Integer
+        Dim tabHeight As Integer
 
-        ctrY = ctrH - OKBt.Size.Height * 2 - FormMargin.top - FormMargin.bottom
-        TabControl1.Size = New Size(ctrW, ctrY)
+        tabHeight = ctrH - OKBt.Size.Height * 2 - FormMargin.top - FormMargin.bottom
+        TabControl1.Size = New Size(ctrW, tabHeight)
         ' The constructor calls this before any tab exists, so the selected tab may be Nothing.
         If Not IsNothing(TabControl1.SelectedTab) Then
             Dim TabItems As TabItem = CType(TabControl1.SelectedTab.TabPage, TabItem)

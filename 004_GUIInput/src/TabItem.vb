@@ -51,7 +51,7 @@ Friend Class TabItem
     '========================================================================================	
     Public Sub initPage()
         Dim i As Integer
-        Dim a As TabPagePanel
+        Dim panel As TabPagePanel
         ' Each array has Count + 1 slots; only the first Count are used.
         Dim panelLocationX() As Integer = New Integer(myPanels.Count) {}
         Dim panelLocationY() As Integer = New Integer(myPanels.Count) {}
@@ -62,28 +62,27 @@ Friend Class TabItem
         ' bottom, and the stacked positions and sizes are recorded.
         For i = 0 To (myPanels.Count) - 1
 
-            a = CType(myPanels(i), TabPagePanel)
-            a.BringToFront()
-            a.TabIndex = i
-            a.Dock = DockStyle.Top
+            panel = CType(myPanels(i), TabPagePanel)
+            panel.BringToFront()
+            panel.TabIndex = i
+            panel.Dock = DockStyle.Top
 
-            panelLocationX(i) = a.Location.X
-            panelLocationY(i) = a.Location.Y
-            panelWidth(i) = a.Width
-            panelHeight(i) = a.Height
+            panelLocationX(i) = panel.Location.X
+            panelLocationY(i) = panel.Location.Y
+            panelWidth(i) = panel.Width
+            panelHeight(i) = panel.Height
         Next i
 
         ' Each panel is then undocked at its stacked position, pushed down by 10 px more per
         ' panel; the third panel (i = 2) moves down 30 px. Anchoring left and right keeps its
         ' width following the page.
         For i = 0 To (myPanels.Count) - 1
-            a = CType(myPanels(i), TabPagePanel)
-            a.Dock = DockStyle.None
-            a.Anchor = CType(((AnchorStyles.Top Or AnchorStyles.Left) _
-                                              Or AnchorStyles.Right), AnchorStyles)
-            a.Location = New Point(panelLocationX(i), panelLocationY(i) + ((i + 1) * 10))
-            a.Width = panelWidth(i)
-            a.Height = panelHeight(i)
+            panel = CType(myPanels(i), TabPagePanel)
+            panel.Dock = DockStyle.None
+            panel.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
+            panel.Location = New Point(panelLocationX(i), panelLocationY(i) + ((i + 1) * 10))
+            panel.Width = panelWidth(i)
+            panel.Height = panelHeight(i)
 
         Next i
     End Sub
@@ -109,16 +108,16 @@ Friend Class TabItem
     Public Sub FormatErrorCheck()
         ' Every panel is checked so each updates its own title colour, and the page fails if
         ' any panel fails. Only the first failing panel's message is kept.
-        Dim a As TabPagePanel
+        Dim panel As TabPagePanel
         Dim i As Integer
         FormatCheckState = True
         FormatErrorMsg = ""
         For i = 0 To (myPanels.Count) - 1
-            a = CType(myPanels(i), TabPagePanel)
-            If a.FormatErrorCheck = False Then
+            panel = CType(myPanels(i), TabPagePanel)
+            If panel.FormatErrorCheck = False Then
                 FormatCheckState = False
                 If FormatErrorMsg = "" Then
-                    FormatErrorMsg = a.tabpanel.ErrorMessage
+                    FormatErrorMsg = panel.tabpanel.ErrorMessage
                 End If
             End If
         Next i
@@ -132,11 +131,10 @@ Friend Class TabItem
         ' input panel's parameter text. A page with no panels returns "".
         Dim i As Integer
         Dim rVal As String = ""
-        Dim a As TabPagePanel
-        Dim newLine As String = Chr(13) & Chr(10)
+        Dim panel As TabPagePanel
         For i = 0 To (myPanels.Count) - 1
-            a = CType(myPanels(i), TabPagePanel)
-            rVal = rVal & a.elementLabel.Text & "," & a.tabpanel.getParameter() & newLine
+            panel = CType(myPanels(i), TabPagePanel)
+            rVal = rVal & panel.elementLabel.Text & "," & panel.tabpanel.getParameter() & vbCrLf
         Next
         Return rVal
     End Function
@@ -149,10 +147,10 @@ Friend Class TabItem
         ' Each panel sizes its input panel from its own width; the page size is only passed
         ' along.
         Dim i As Integer
-        Dim a As TabPagePanel
+        Dim panel As TabPagePanel
         For i = 0 To (myPanels.Count) - 1
-            a = CType(myPanels(i), TabPagePanel)
-            a.setTabPageSize(Me.Size)
+            panel = CType(myPanels(i), TabPagePanel)
+            panel.setTabPageSize(Me.Size)
         Next i
     End Sub
 End Class

@@ -20,12 +20,11 @@ Friend Class TabNumberPanel
     '========================================================================================	
     Public Sub New(ByVal ele() As String, ByVal typ As String)
 
-        Dim marginTop As Integer = CType(TabPageItem.panelMargin.top, Integer)
-        Dim marginLeft As Integer = CType(TabPageItem.panelMargin.left, Integer)
+        Dim marginTop As Integer = TabPageItem.panelMargin.top
+        Dim marginLeft As Integer = TabPageItem.panelMargin.left
         Dim cnt As Integer
 
-        Dim trimedEle() As String
-        Dim rangeFlag As Boolean = False
+        Dim minIsOpen As Boolean = False
 
         textType = typ
 
@@ -69,7 +68,7 @@ Friend Class TabNumberPanel
             mini = CType(maxmin(0), Double)
         Else
             mini = Double.MinValue
-            rangeFlag = True
+            minIsOpen = True
         End If
 
         If maxmin(1) <> "" Then
@@ -80,7 +79,7 @@ Friend Class TabNumberPanel
 
         ' The starting default is the minimum, or the maximum when the minimum is open; ":100"
         ' gives "100".
-        If rangeFlag = True Then
+        If minIsOpen = True Then
             defaultValue = CStr(max)
         Else
             defaultValue = CStr(mini)
@@ -277,7 +276,7 @@ Friend Class TabNumberPanel
         Dim cnt As Integer
         Dim a As InputBox
 
-        Dim useWidth As Integer = Me.Size.Width() - CType(TabPageItem.panelMargin.left, Integer) - CType(TabPageItem.panelMargin.right, Integer)
+        Dim useWidth As Integer = Me.Size.Width() - TabPageItem.panelMargin.left - TabPageItem.panelMargin.right
 
         For cnt = 0 To Me.Controls.Count - 1
             a = CType(Me.Controls(cnt), InputBox)

@@ -83,12 +83,12 @@ Public Function GetLabelWidth(ByVal strLabelArray As String, ByVal stringFont As
     Dim strTemp As String
     Dim sizeTemp As New SizeF
     Dim strLabels As String() = strLabelArray.Split(CType("|", Char))
-    Dim intStart As Integer
+    Dim intIndex As Integer
     Dim intWidth As Integer = 0
     Dim trimmedLabel As String = ""
 
-    For intStart = 0 To strLabels.Length - 1
-        strTemp = strLabels(intStart).Trim()
+    For intIndex = 0 To strLabels.Length - 1
+        strTemp = strLabels(intIndex).Trim()
         sizeTemp = g.MeasureString(strTemp, stringFont)
         If intWidth < sizeTemp.Width Then
             ' CType rounds the fractional width to the nearest integer, so 37.6 becomes 38.
