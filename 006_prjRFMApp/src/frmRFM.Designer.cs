@@ -7,7 +7,7 @@ namespace prjRFMApp
 		// The host object that loadObject hands in; every host call goes through it late-bound.
 		private object m_vmsObj;
 		// Date format of the purchase-date column, chosen in Dialog1.
-		private string fmtStrA;
+		private string dateFormat;
 		// True while loadInfo restores settings, so the radio buttons do not rebuild the grids.
 		private bool isLoadingInfo;
 		// True while makeGridList runs, so the value changes it causes do not call it again.

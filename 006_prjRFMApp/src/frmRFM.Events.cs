@@ -9,7 +9,7 @@ namespace prjRFMApp
 	{
 		public frmRFM()
 		{
-			fmtStrA = "自動検出";
+			dateFormat = "自動検出";
 			isLoadingInfo = false;
 			InitializeComponent();
 		}
@@ -285,14 +285,14 @@ namespace prjRFMApp
 		private void Button7_Click(object sender, System.EventArgs e)
 		{
 			Dialog1 f = new Dialog1();
-			f.ComboBox1.Text = fmtStrA;
+			f.ComboBox1.Text = dateFormat;
 			f.TopMost = true;
 			f.ShowDialog();
 
 			if (Operators.CompareString(Strings.Trim(f.formatStr), "", false) != 0)
 			{
-				fmtStrA = f.formatStr;
-				Label11.Text = "（日付形式＝" + Strings.Trim(fmtStrA) + "）";
+				dateFormat = f.formatStr;
+				Label11.Text = "（日付形式＝" + Strings.Trim(dateFormat) + "）";
 			}
 			f.Dispose();
 		}

@@ -52,10 +52,10 @@ if (writeVmsInfoByRef("購買日", ref arg))
 {
 	cboTarget.Text = Conversions.ToString(arg);
 }
-arg = this.fmtStrA;
+arg = this.dateFormat;
 if (writeVmsInfoByRef("購買日.Format", ref arg))
 {
-	this.fmtStrA = Conversions.ToString(arg);
+	this.dateFormat = Conversions.ToString(arg);
 }
 
 //'--

@@ -207,7 +207,7 @@ namespace prjRFMApp
 					tmpOut = "toDate=\"" + Conversions.ToString(DateTimePicker3.Value) + "\";";
 
 					FileSystem.PrintLine(fn, tmpOut);
-					tmpOut = "fmtSpec={ \"" + fmtStrA + "\",\"自動検出\" };";
+					tmpOut = "fmtSpec={ \"" + dateFormat + "\",\"自動検出\" };";
 
 					FileSystem.PrintLine(fn, tmpOut);
 					tmpOut = "tmpA=date_proc_period(table(\"" + ComboBox6.Text + "\"),toDate,fmtSpec,\"日数\");";
@@ -226,7 +226,7 @@ namespace prjRFMApp
 					tmpOut = "frmDate=\"" + Conversions.ToString(DateTimePicker1.Value) + "\";";
 
 					FileSystem.PrintLine(fn, tmpOut);
-					tmpOut = "fmtSpec={ \"自動検出\",\"" + fmtStrA + "\"};";
+					tmpOut = "fmtSpec={ \"自動検出\",\"" + dateFormat + "\"};";
 
 					FileSystem.PrintLine(fn, tmpOut);
 					tmpOut = "tmpA=date_proc_period(frmDate, table(\"" + ComboBox6.Text + "\"),fmtSpec,\"日数\");";
@@ -260,7 +260,7 @@ namespace prjRFMApp
 					tmpOut = "frmDate=\"" + Conversions.ToString(wrkDate.Date) + "\";";
 
 					FileSystem.PrintLine(fn, tmpOut);
-					tmpOut = "fmtSpec={ \"自動検出\",\"" + fmtStrA + "\"};";
+					tmpOut = "fmtSpec={ \"自動検出\",\"" + dateFormat + "\"};";
 
 					FileSystem.PrintLine(fn, tmpOut);
 					tmpOut = "tmpA=date_proc_period(frmDate, table(\"" + ComboBox6.Text + "\"),fmtSpec,\"日数\");";
@@ -279,7 +279,7 @@ namespace prjRFMApp
 			tmpOut = "cntName=\"xxRFM.R日数\";";
 
 			FileSystem.PrintLine(fn, tmpOut);
-			tmpOut = "fmtSpec={ \"" + fmtStrA + "\",\"自動検出\" };";
+			tmpOut = "fmtSpec={ \"" + dateFormat + "\",\"自動検出\" };";
 
 			FileSystem.PrintLine(fn, tmpOut);
 			tmpOut = "dayCnt(cntName)=date_proc_period(table(\"" + ComboBox6.Text + "\"),toDate,fmtSpec,\"日数\");";
@@ -332,21 +332,21 @@ namespace prjRFMApp
 			FileSystem.PrintLine(fn, tmpOut);
 		}
 
-		public bool blocking(string markStr, string bgFlag, long nGroup, ref string[] ans)
+		public bool blocking(string markStr, string method, long nGroup, ref string[] ans)
 		{
-			string tmpIn;
+			string inputFile;
 			bool retVal;
 			string tScript;
 			long k;
 			string tmpOutRFM = "";
 
 			int fn = FileSystem.FreeFile();
-			tmpIn = Conversions.ToString(NewLateBinding.LateGet(m_vmsObj, null, "getInputVdtFile", new object[] { 0 }, null, null, null));
+			inputFile = Conversions.ToString(NewLateBinding.LateGet(m_vmsObj, null, "getInputVdtFile", new object[] { 0 }, null, null, null));
 			string scriptFile = Conversions.ToString(NewLateBinding.LateGet(m_vmsObj, null, "getOneTempFile", new object[0], null, null, null));
 			tmpOutRFM = Conversions.ToString(Operators.ConcatenateObject(NewLateBinding.LateGet(m_vmsObj, null, "getOneTempFile", new object[0], null, null, null), ".txt"));
 			System.IO.File.Delete(tmpOutRFM);
 			FileSystem.FileOpen(fn, scriptFile, OpenMode.Output, OpenAccess.Default, OpenShare.Default, -1);
-			tScript = "table=read_binary(\"" + tmpIn + "\");";
+			tScript = "table=read_binary(\"" + inputFile + "\");";
 
 			FileSystem.PrintLine(fn, tScript);
 			makeScriptForDataFilter(fn);
@@ -365,7 +365,7 @@ namespace prjRFMApp
 				FileSystem.PrintLine(fn, tScript);
 			}
 
-			if (Operators.CompareString(bgFlag, "等間隔", false) == 0) {
+			if (Operators.CompareString(method, "等間隔", false) == 0) {
 				tScript = "nItem=" + Conversions.ToString(nGroup) + ";";
 
 				FileSystem.PrintLine(fn, tScript);
@@ -385,7 +385,7 @@ namespace prjRFMApp
 				tScript = "dump_to_file(a,\"" + tmpOutRFM + "\");";
 
 				FileSystem.PrintLine(fn, tScript);
-			} else if (Operators.CompareString(bgFlag, "等数", false) == 0) {
+			} else if (Operators.CompareString(method, "等数", false) == 0) {
 				tScript = "nItem=" + Conversions.ToString(nGroup) + ";";
 
 				FileSystem.PrintLine(fn, tScript);
@@ -408,7 +408,7 @@ namespace prjRFMApp
 				FileSystem.PrintLine(fn, tScript);
 			}
 
-			FileSystem.FileClose(new int[] { fn });
+			FileSystem.FileClose(fn);
 
 			object[] args = new object[] { scriptFile, "FRM分析.Grouping" };
 			bool[] copyBack = new bool[] { true, false };
@@ -426,7 +426,7 @@ namespace prjRFMApp
 					ans[(int)k] = Strings.Format(Conversions.ToDouble(FileSystem.LineInput(fn)), "0.000");
 				}
 
-				FileSystem.FileClose(new int[] { fn });
+				FileSystem.FileClose(fn);
 				System.IO.File.Delete(scriptFile);
 				retVal = true;
 			}
@@ -434,7 +434,7 @@ namespace prjRFMApp
 			return retVal;
 		}
 
-		public void setDataGrid(ref System.Windows.Forms.DataGridView dgV, long nGroup, string[] blkAry)
+		public void setDataGrid(ref System.Windows.Forms.DataGridView dgV, long nGroup, string[] borders)
 		{
 			long k;
 			System.Windows.Forms.DataGridViewRow newRow;
@@ -444,8 +444,8 @@ namespace prjRFMApp
 				newRow = new System.Windows.Forms.DataGridViewRow();
 				newRow.CreateCells(dgV);
 				newRow.Cells[0].Value = k + 1;
-				newRow.Cells[1].Value = blkAry[(int)k];
-				newRow.Cells[2].Value = blkAry[(int)k + 1];
+				newRow.Cells[1].Value = borders[(int)k];
+				newRow.Cells[2].Value = borders[(int)k + 1];
 				dgV.Rows.Add(newRow);
 			}
 		}

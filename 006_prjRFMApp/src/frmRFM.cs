@@ -67,8 +67,8 @@ namespace prjRFMApp
 				return false;
 			}
 
-			fmtStrA = infoValue;
-			Label11.Text = "（日付形式＝" + Strings.Trim(fmtStrA) + "）";
+			dateFormat = infoValue;
+			Label11.Text = "（日付形式＝" + Strings.Trim(dateFormat) + "）";
 			paramValue = "終了日";
 			ret_val = callReadInfoMsg(ref paramValue, ref infoValue);
 

@@ -22,9 +22,9 @@ namespace prjRFMApp
 
 		public static void main()
 		{
-			frmRFM fmf = new frmRFM();
-			fmf.TopMost = true;
-			fmf.ShowDialog();
+			frmRFM form = new frmRFM();
+			form.TopMost = true;
+			form.ShowDialog();
 		}
 
 		public static bool asInteger(string a, ref int ans)
