@@ -68,7 +68,6 @@ Public Class frmMain
     Public Function loadObject(ByVal vmsObj As Object) As Boolean
         ' Entry point from the host. Keeps the host object, restores saved groups or creates one
         ' default group, then expands every row.
-        Dim i As Integer
 
         Try
             m_vmsObj = vmsObj
@@ -112,8 +111,6 @@ Public Class frmMain
         Dim strScriptFileName As String
         Dim strScript As String
         Dim myArr() As String
-
-        Dim result As Object()
 
         Try
             If Not makeInfo() Then
@@ -176,7 +173,6 @@ Public Class frmMain
     Public Function loadInfo() As Boolean
         Dim dataColItem As String
         Dim sonItemNo As Integer
-        Dim sonItemNO_EachP As String()
 
         Dim ultBand1, ultBand2 As Integer
         Dim condItemsStr As String
@@ -186,10 +182,7 @@ Public Class frmMain
 
         Dim pi As Integer = 0
         Dim putid As Integer
-        Dim sonItemNo_Ceil As Integer = 0
 
-        Dim string4MSG As String
-        Dim testStr As String
 
         Dim ultRow1 As UltraDataRow
         Dim ultSonRow1 As UltraDataRow
@@ -198,8 +191,6 @@ Public Class frmMain
         Dim condValue As String
 
         Dim result As Object
-
-        Dim N As Integer
 
         Try
             If Common.debugMessageFlag Then
@@ -295,15 +286,7 @@ Public Class frmMain
 
                         Catch ex As Exception
 
-                            Dim myMsg(5) As String
-
-                            myMsg(0) = Me.GetType.FullName.ToString
-                            myMsg(1) = "/"
-                            myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-                            myMsg(3) = vbCr
-                            myMsg(4) = ex.Message
-
-                            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4) & vbCr & "(抽出条件行)", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message & vbCr & "(抽出条件行)", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         End Try
 
@@ -335,15 +318,7 @@ Public Class frmMain
 
                                 Catch ex As Exception
 
-                                    Dim myMsg(5) As String
-
-                                    myMsg(0) = Me.GetType.FullName.ToString
-                                    myMsg(1) = "/"
-                                    myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-                                    myMsg(3) = vbCr
-                                    myMsg(4) = ex.Message
-
-                                    MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4) & vbCr & "(文字列項目行)", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                    MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message & vbCr & "(文字列項目行)", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                                 End Try
 
@@ -380,15 +355,7 @@ Public Class frmMain
             loadInfo = True
 
         Catch ex As Exception
-            Dim myMsg(4) As String
-
-            myMsg(0) = Me.GetType.FullName.ToString
-            myMsg(1) = "/"
-            myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-            myMsg(3) = vbCr
-            myMsg(4) = ex.Message
-
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             loadInfo = False
 
@@ -399,16 +366,12 @@ Public Class frmMain
     ''' writes one entry per group and per condition, followed by the input column list.
     ''' </summary>
     Public Function makeInfo() As Boolean
-        Dim bCond As Boolean, bRes As Boolean
-        Dim i, j, s, e As Integer
+        Dim bRes As Boolean
+        Dim i, j As Integer
 
-        Dim item As String
-        Dim itemList() As String
         Dim colName As String = ""
-        Dim colType As String = ""
 
         Dim infoMsg As String
-        Dim Str4Msg As String
 
         Dim ultDataRowParent As UltraDataRow
         Dim ultDataRowCond As UltraDataRow
@@ -417,17 +380,12 @@ Public Class frmMain
 
         Dim colSearch As String
 
-        Dim result As Object
-
         Dim sonDataRow As Infragistics.Win.UltraWinDataSource.UltraDataRowsCollection
 
         Dim ID As Integer
         Dim condMsg As String
-        Dim iPi As Integer
 
-        Dim arr() As String
 
-        Dim retStr As String
 
         Try
             If Not ScriptMaker() Then
@@ -525,15 +483,7 @@ Exit_Kadg_For1:
 
         Catch ex As Exception
 
-            Dim myMsg(4) As String
-
-            myMsg(0) = Me.GetType.FullName.ToString
-            myMsg(1) = "/"
-            myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-            myMsg(3) = vbCr
-            myMsg(4) = ex.Message
-
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             makeInfo = False
 
@@ -544,10 +494,6 @@ Exit_Kadg_For1:
     ''' for an empty script or on error.
     ''' </summary>
     Private Function MakeScriptFile(ByVal strScript As String) As String
-        Dim strFileName() As String
-        Dim strTmp As String = ""
-        Dim i As Short
-        Dim intFreeFile As Integer
         Dim strOutFile, strAnsFile As String
 
         Try
@@ -607,8 +553,6 @@ Exit_Kadg_For1:
     ''' </summary>
     Public Sub SetupOutputTableInfo()
         Dim nRowOutput As Integer
-        Dim arCol() As String
-        Dim selstr As String
         Dim i, j As Integer
         Dim tempStr As String
 
@@ -645,7 +589,6 @@ Exit_Kadg_For1:
     End Sub
     Private Function GetOutputPath(ByVal strInputFile As String) As String
         Dim separator() As String
-        Dim i As Integer
         Dim strTmpPath As String
         Dim strOutPath As String
 
@@ -666,7 +609,7 @@ Exit_Kadg_For1:
         End Try
     End Function
     ''' <summary>
-    ''' Replaces every backslash (code 92) with sep, so "a\b\c" with "/" gives "a/b/c". Returns ""
+    ''' Replaces every backslash with sep, so "a\b\c" with "/" gives "a/b/c". Returns ""
     ''' on error.
     ''' </summary>
     Public Function separatorFullPath(ByRef fPath As String, ByVal sep As String) As String
@@ -676,7 +619,7 @@ Exit_Kadg_For1:
         Try
             tmpPath = ""
             For i = 1 To Len(fPath)
-                If Asc(Mid(fPath, i, 1)) = 92 Then
+                If Asc(Mid(fPath, i, 1)) = Asc("\") Then
                     tmpPath = tmpPath + sep
                 Else
                     tmpPath = tmpPath + Mid(fPath, i, 1)
@@ -1003,7 +946,6 @@ Exit_Kadg_For1:
 
     Private Sub ultGrid_BeforeRowsDeleted(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.BeforeRowsDeletedEventArgs) Handles ultGrid.BeforeRowsDeleted
         Dim result As DialogResult
-        Dim Keys As System.Windows.Forms.Keys
 
         Try
             ' The grid's own prompt is replaced by the message below.
@@ -1340,8 +1282,6 @@ Exit_Kadg_For1:
 
             Dim cellSelected As Boolean
 
-            Dim msg() As Object
-
             msgInfo = ""
 
             ultRow = e.Cell.Row
@@ -1449,15 +1389,7 @@ Exit_Kadg_For1:
 
             Catch ex As Exception
 
-                Dim myMsg(4) As String
-
-                myMsg(0) = Me.GetType.FullName.ToString
-                myMsg(1) = "/"
-                myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-                myMsg(3) = vbCr
-                myMsg(4) = ex.Message
-
-                MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             End Try
 
@@ -1615,7 +1547,6 @@ Exit_Kadg_For1:
         Dim i, j As Integer
         Dim mainDataRow, sonDataRow As UltraDataRow
         Dim infoMsg As String
-        Dim Str4Msg As String
         Dim tmpStr00, tmpStr01 As String
         Dim outStr As String
 
@@ -1733,16 +1664,11 @@ Exit_Kadg_For1:
     Public Function GetScriptStatement4Group(ByVal dataRowParent As UltraDataRow) As Boolean
         Dim myDataRows As UltraDataRowsCollection
         Dim mainScriptPattern As String
-        Dim msg, whereStr As String
         Dim i As Integer
-        Dim mainDataRow As UltraDataRow, sonDataRow As UltraDataRow
+        Dim sonDataRow As UltraDataRow
         Dim andOr(), condStr() As String, condDefine4Str() As String
-        Dim infoMsg As String
         Dim Str4Msg As String
-        Dim outStr As String
         Dim tmpStr01 As String
-
-        Dim strStr As String
 
         Try
 
@@ -1858,15 +1784,7 @@ Exit_Kadg_For1:
             GetScriptStatement4Group = True
 
         Catch ex As Exception
-            Dim myMsg(4) As String
-
-            myMsg(0) = Me.GetType.FullName.ToString
-            myMsg(1) = "/"
-            myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-            myMsg(3) = vbCr
-            myMsg(4) = ex.Message
-
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
             GetScriptStatement4Group = False
@@ -1879,7 +1797,6 @@ Exit_Kadg_For1:
     ''' when the column or target is missing, or when a numeric target is not a number.
     ''' </summary>
     Public Function GetScriptStatement4Condition(ByVal dataRowParent As UltraDataRow, ByRef strCondDef As String, ByRef strCond As String, ByRef strAndOr As String) As Boolean
-        Dim condDef As String, cond As String
         Dim tmpStr As String
         Dim strTmp() As String, condStr As String
         Dim typeStr As String, myValue As String, sonDef As String
@@ -1955,15 +1872,7 @@ Exit_Kadg_For1:
             GetScriptStatement4Condition = True
 
         Catch ex As Exception
-            Dim myMsg(4) As String
-
-            myMsg(0) = Me.GetType.FullName.ToString
-            myMsg(1) = "/"
-            myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-            myMsg(3) = vbCr
-            myMsg(4) = ex.Message
-
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
             GetScriptStatement4Condition = False
@@ -2030,7 +1939,7 @@ Exit_Kadg_For1:
                         ' Keys.Shift is 65536, Control 131072 and Alt 262144. Integer division by
                         ' 65536 therefore gives 1 only for Shift alone; Shift+Ctrl gives 3 and is
                         ' handled as a plain click that moves the anchor.
-                        shiftState = Control.ModifierKeys \ 65536
+                        shiftState = Control.ModifierKeys \ Keys.Shift
 
                         If shiftState <> 1 Then
                             lastCell = ultCell
@@ -2176,15 +2085,7 @@ Exit_Kadg_For1:
 
 
         Catch ex As Exception
-            Dim myMsg(4) As String
-
-            myMsg(0) = Me.GetType.FullName.ToString
-            myMsg(1) = "/"
-            myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-            myMsg(3) = vbCr
-            myMsg(4) = ex.Message
-
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
@@ -2205,15 +2106,7 @@ Exit_Kadg_For1:
             Me.ultGrid.DisplayLayout.Bands(1).Columns("最大").Width = iw
 
         Catch ex As Exception
-            Dim myMsg(4) As String
-
-            myMsg(0) = Me.GetType.FullName.ToString
-            myMsg(1) = "/"
-            myMsg(2) = System.Reflection.MethodBase.GetCurrentMethod.ToString
-            myMsg(3) = vbCr
-            myMsg(4) = ex.Message
-
-            MessageBox.Show(myMsg(0) & myMsg(1) & myMsg(2) & myMsg(3) & myMsg(4), Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
