@@ -177,11 +177,11 @@ Public Class frmMain
         Dim ultBand1, ultBand2 As Integer
         Dim condItemsStr As String
         Dim arr() As String
-        Dim exIdx As Integer
+        Dim groupIdx As Integer
         Dim arrIdx As Integer
 
-        Dim pi As Integer = 0
-        Dim putid As Integer
+        Dim detailIdx As Integer = 0
+        Dim targetIdx As Integer
 
 
         Dim ultRow1 As UltraDataRow
@@ -222,10 +222,10 @@ Public Class frmMain
                 loadInfo = True
                 Exit Function
             Else
-                exIdx = 0
+                groupIdx = 0
                 condValue = ""
                 While True
-                    dataColItem = "結果" + (exIdx + 1).ToString
+                    dataColItem = "結果" + (groupIdx + 1).ToString
                     result = m_vmsObj.readInfoMsg(dataColItem, condValue)
                     If Not result Then Exit While
                     If condValue = "" Then Exit While
@@ -243,7 +243,7 @@ Public Class frmMain
                     'グループの処理
                     sonItemNo = 0
                     While True
-                        dataColItem = "結果" + (exIdx + 1).ToString + ".Cond" + (sonItemNo + 1).ToString
+                        dataColItem = "結果" + (groupIdx + 1).ToString + ".Cond" + (sonItemNo + 1).ToString
                         result = m_vmsObj.readInfoMsg(dataColItem, condValue)
                         If Not result Then Exit While
                         If condValue = "" Then Exit While
@@ -301,20 +301,20 @@ Public Class frmMain
                             ' column has no row to check, though it stays in 対象.
                             arr = Common.SplitTargetList(condItemsStr)
 
-                            For pi = 0 To myChildRows.Count - 1
+                            For detailIdx = 0 To myChildRows.Count - 1
                                 Try
-                                    ultSonRow2 = myChildRows(pi)
+                                    ultSonRow2 = myChildRows(detailIdx)
                                     condValue = ultSonRow2.Item("内容").ToString
                                     ' Stops at Length-2 to skip the empty element after the
                                     ' trailing comma of a saved target list: "A,B," checks only
                                     ' "A" and "B".
-                                    For putid = 0 To arr.Length - 2
-                                        If condValue = arr(putid) Then
+                                    For targetIdx = 0 To arr.Length - 2
+                                        If condValue = arr(targetIdx) Then
                                             ultSonRow2.Item("選択") = True
 
                                             Exit For
                                         End If
-                                    Next putid
+                                    Next targetIdx
 
                                 Catch ex As Exception
 
@@ -337,12 +337,12 @@ Public Class frmMain
                         End If
                         sonItemNo += 1
                     End While
-                    exIdx += 1
+                    groupIdx += 1
                 End While
 
                 ' No saved group at all counts as failure, so loadObject creates the default
                 ' group.
-                If exIdx = 0 Then
+                If groupIdx = 0 Then
                     loadInfo = False
                     Exit Function
                 End If
@@ -382,7 +382,7 @@ Public Class frmMain
 
         Dim sonDataRow As Infragistics.Win.UltraWinDataSource.UltraDataRowsCollection
 
-        Dim ID As Integer
+        Dim nScriptLine As Integer
         Dim condMsg As String
 
 
@@ -430,9 +430,9 @@ Public Class frmMain
                 Next
             Next
 
-            ID = 1
+            nScriptLine = 1
 
-            Dim strScriptARR(ID) As String
+            Dim strScriptARR(nScriptLine) As String
             Dim j1 As Integer
 
             infoMsg = "input="
@@ -456,13 +456,13 @@ Public Class frmMain
                             bRes = True
                             ' The GoTo leaves both nested loops as soon as one condition uses the
                             ' column.
-                            GoTo Exit_Kadg_For1
+                            GoTo Exit_ColSearch
                         End If
 
                     Next j1
                 Next
 
-Exit_Kadg_For1:
+Exit_ColSearch:
 
                 If bRes Then
                     infoMsg = infoMsg & colNames(j) & "," & colTypes(j).ToString & ","
@@ -476,8 +476,8 @@ Exit_Kadg_For1:
                 m_vmsObj.printMsgToVMS(System.DateTime.Now.ToString + "  writeInfoMsgClose:" & vbCr + m_vmsObj.m_ifoFile)
             End If
 
-            ' strScriptARR has two slots (0 to ID), but only slot 0 is filled.
-            Call m_vmsObj.writeInfoMsgClose(ID, strScriptARR)
+            ' strScriptARR has two slots (0 to nScriptLine), but only slot 0 is filled.
+            Call m_vmsObj.writeInfoMsgClose(nScriptLine, strScriptARR)
 
             makeInfo = True
 
@@ -641,18 +641,18 @@ Exit_Kadg_For1:
     ''' Sets drop-down editors on the condition band: the operator list and the column list.
     ''' </summary>
     Private Sub ultGrid_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles ultGrid.InitializeLayout
-        Dim debugStr As String = "start..."
+        Dim colKey As String = "start..."
         Try
 
-            debugStr = "条件結合"
+            colKey = "条件結合"
 
-            debugStr = "条件演算"
-            e.Layout.Bands(1).Columns(debugStr).ValueList = Me.GetKankeiEnzanValueList
-            e.Layout.Bands(1).Columns(debugStr).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
+            colKey = "条件演算"
+            e.Layout.Bands(1).Columns(colKey).ValueList = Me.GetKankeiEnzanValueList
+            e.Layout.Bands(1).Columns(colKey).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
 
-            debugStr = "列名"
-            e.Layout.Bands(1).Columns(debugStr).ValueList = Me.GetDataItemsValueList
-            e.Layout.Bands(1).Columns(debugStr).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
+            colKey = "列名"
+            e.Layout.Bands(1).Columns(colKey).ValueList = Me.GetDataItemsValueList
+            e.Layout.Bands(1).Columns(colKey).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
 
         Catch ex As Exception
             MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1492,7 +1492,7 @@ Exit_Kadg_For1:
         End Try
     End Sub
 
-    Private Sub frmSetup_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub frmMain_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         Try
         Catch ex As Exception
             MessageBox.Show(Me.GetType.FullName.ToString + "/" + System.Reflection.MethodBase.GetCurrentMethod.ToString + vbCr + ex.Message, Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1546,12 +1546,12 @@ Exit_Kadg_For1:
     Private Function ScriptMaker() As Boolean
         Dim i, j As Integer
         Dim mainDataRow, sonDataRow As UltraDataRow
-        Dim infoMsg As String
-        Dim tmpStr00, tmpStr01 As String
-        Dim outStr As String
+        Dim otherNotName As String
+        Dim resultName, notResultName As String
+        Dim otherName As String
 
         Try
-            tmpStr00 = Me.txtScript.Text.Trim
+            resultName = Me.txtScript.Text.Trim
             Me.txtScript.Text = ""
 
             If (ultDataSource.Rows.Count <= 0) Then
@@ -1576,13 +1576,13 @@ Exit_Kadg_For1:
                 '中間データ項目
                 mainDataRow = ultDataSource.Rows(i)
 
-                tmpStr00 = mainDataRow("結果名").ToString.Trim
-                tmpStr01 = mainDataRow("NOT結果名").ToString.Trim
+                resultName = mainDataRow("結果名").ToString.Trim
+                notResultName = mainDataRow("NOT結果名").ToString.Trim
 
                 ' A group's result name and NOT name must differ.
-                If ((tmpStr00 = tmpStr01) And (tmpStr01 <> "")) Then
+                If ((resultName = notResultName) And (notResultName <> "")) Then
                     Me.ultGrid.Rows(mainDataRow.Index).Cells("結果名").Activate()
-                    MessageBox.Show("結果名「" & tmpStr00 & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show("結果名「" & resultName & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                     ScriptMaker = False
                     Exit Function
@@ -1594,27 +1594,27 @@ Exit_Kadg_For1:
                     '中間データ項目
                     sonDataRow = ultDataSource.Rows(j)
 
-                    outStr = sonDataRow("結果名").ToString.Trim
-                    infoMsg = sonDataRow("NOT結果名").ToString.Trim
+                    otherName = sonDataRow("結果名").ToString.Trim
+                    otherNotName = sonDataRow("NOT結果名").ToString.Trim
 
                     ' Both names of this group are compared with both names of every later group,
                     ' which covers every pair once. Empty NOT names never count as duplicates, but
                     ' two empty result names do. GetScriptStatement4Group has already stripped
                     ' spaces from the names, so "a b" and "ab" collide.
-                    If ((tmpStr00 = outStr) Or ((tmpStr00 = infoMsg) And (infoMsg <> ""))) Then
+                    If ((resultName = otherName) Or ((resultName = otherNotName) And (otherNotName <> ""))) Then
 
                         Me.ultGrid.Rows(mainDataRow.Index).Cells("結果名").Activate()
 
-                        MessageBox.Show("結果名「" & tmpStr00 & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("結果名「" & resultName & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
                         ScriptMaker = False
                         Exit Function
-                    ElseIf (tmpStr01 = outStr And tmpStr01 <> "") Or ((tmpStr01 = infoMsg) And (infoMsg <> "")) Then
+                    ElseIf (notResultName = otherName And notResultName <> "") Or ((notResultName = otherNotName) And (otherNotName <> "")) Then
 
                         Me.ultGrid.Rows(mainDataRow.Index).Cells("NOT結果名").Activate()
 
-                        MessageBox.Show("結果名「" & tmpStr01 & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("結果名「" & notResultName & "」は重複しています。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
                         ScriptMaker = False
@@ -1624,12 +1624,12 @@ Exit_Kadg_For1:
                 Next
                 '---チェック　重複
 
-                If Not Common.IsGoodFileName(tmpStr00) Then
+                If Not Common.IsGoodFileName(resultName) Then
                     Me.ultGrid.Rows(mainDataRow.Index).Cells("結果名").Activate()
                     ' An empty result name fails the same file-name check but gets a prompt asking
                     ' for a name instead.
-                    If (tmpStr00.Length > 0) Then
-                        MessageBox.Show("結果名「" & tmpStr00 & "」は正しくないです。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    If (resultName.Length > 0) Then
+                        MessageBox.Show("結果名「" & resultName & "」は正しくないです。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
                         MessageBox.Show("結果名を入力してください。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
@@ -1637,11 +1637,11 @@ Exit_Kadg_For1:
                     Exit Function
                 End If
                 ' The NOT name is optional and is checked only when present.
-                If (tmpStr01.Length > 0) Then
-                    If Not Common.IsGoodFileName(tmpStr01) Then
+                If (notResultName.Length > 0) Then
+                    If Not Common.IsGoodFileName(notResultName) Then
 
                         Me.ultGrid.Rows(mainDataRow.Index).Cells("NOT結果名").Activate()
-                        MessageBox.Show("NOT結果名「" & tmpStr01 & "」は正しくないです。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show("NOT結果名「" & notResultName & "」は正しくないです。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         ScriptMaker = False
                         Exit Function
                     End If
@@ -1667,7 +1667,7 @@ Exit_Kadg_For1:
         Dim i As Integer
         Dim sonDataRow As UltraDataRow
         Dim andOr(), condStr() As String, condDefine4Str() As String
-        Dim Str4Msg As String
+        Dim groupScript As String
         Dim tmpStr01 As String
 
         Try
@@ -1719,11 +1719,11 @@ Exit_Kadg_For1:
             ' Pattern definitions go before the sel lines so each patN exists before it is used.
             ' Pattern numbers follow the condition's position within its group, so each group with
             ' a string condition at that position redefines the same name.
-            Str4Msg = ""
+            groupScript = ""
 
             For i = 0 To myDataRows.Count - 1
                 If condDefine4Str(i) <> "" Then
-                    Str4Msg = Str4Msg & condDefine4Str(i) & vbCrLf
+                    groupScript = groupScript & condDefine4Str(i) & vbCrLf
                 End If
             Next
 
@@ -1751,7 +1751,7 @@ Exit_Kadg_For1:
 
                 dataRowParent("結果名") = tmpStr01
 
-                Str4Msg = Str4Msg & dataRowParent("結果名").ToString.Trim & " = sel ( " & mainScriptPattern & ", table );" + vbCrLf
+                groupScript = groupScript & dataRowParent("結果名").ToString.Trim & " = sel ( " & mainScriptPattern & ", table );" + vbCrLf
 
                 ' A NOT name that cannot be read is treated as empty, which leaves the complement
                 ' statement out.
@@ -1769,7 +1769,7 @@ Exit_Kadg_For1:
 
                     ' The NOT result selects the complement of the same expression, e.g. rest =
                     ' sel ( not ( ... ), table );
-                    Str4Msg = Str4Msg & dataRowParent("NOT結果名").ToString.Trim & " = sel ( not ( " & mainScriptPattern & " ), table );" & vbCrLf
+                    groupScript = groupScript & dataRowParent("NOT結果名").ToString.Trim & " = sel ( not ( " & mainScriptPattern & " ), table );" & vbCrLf
 
                 End If
 
@@ -1779,7 +1779,7 @@ Exit_Kadg_For1:
                 Exit Function
             End If
 
-            Me.txtScript.Text = Me.txtScript.Text & Str4Msg
+            Me.txtScript.Text = Me.txtScript.Text & groupScript
 
             GetScriptStatement4Group = True
 
@@ -1798,8 +1798,8 @@ Exit_Kadg_For1:
     ''' </summary>
     Public Function GetScriptStatement4Condition(ByVal dataRowParent As UltraDataRow, ByRef strCondDef As String, ByRef strCond As String, ByRef strAndOr As String) As Boolean
         Dim tmpStr As String
-        Dim strTmp() As String, condStr As String
-        Dim typeStr As String, myValue As String, sonDef As String
+        Dim strTmp() As String, patName As String
+        Dim typeStr As String, myValue As String, colName As String
 
         Dim myEnzan As String
 
@@ -1817,14 +1817,14 @@ Exit_Kadg_For1:
             End If
 
             '列名の項目,方法、項目,条件用
-            sonDef = dataRowParent("列名").ToString.Trim
+            colName = dataRowParent("列名").ToString.Trim
             typeStr = dataRowParent("列属性").ToString.Trim
             myValue = dataRowParent("対象").ToString
             myEnzan = dataRowParent("条件演算").ToString.Trim
 
             ' A condition without a column or target fails, and the caller then reports the whole
             ' group as wrongly set.
-            If (sonDef = "" Or myValue = "") Then
+            If (colName = "" Or myValue = "") Then
                 GetScriptStatement4Condition = False
                 Exit Function
             End If
@@ -1838,7 +1838,7 @@ Exit_Kadg_For1:
 
             If typeStr = "文字列" Then
                 '文字属性：
-                condStr = "pat" & dataRowParent.Index + 1
+                patName = "pat" & dataRowParent.Index + 1
 
                 strTmp = Common.SplitTargetList(myValue)
 
@@ -1855,18 +1855,18 @@ Exit_Kadg_For1:
                     strCondDef = strCondDef & ", """ & strTmp(j) & """"
                 Next
 
-                strCondDef = condStr & " = { " & strCondDef & " };"
+                strCondDef = patName & " = { " & strCondDef & " };"
 
                 ' Each value is wrapped in double quotes as it stands, and belong tests the column
                 ' against the pattern list.
-                strCond = "belong( table( """ & sonDef & """ ), " & condStr & " )"
+                strCond = "belong( table( """ & colName & """ ), " & patName & " )"
             Else
                 strCondDef = ""
 
                 ' Operator and value are inserted as stored: with ">=" and target 18 this yields
                 ' table( "age" ) >= 18. The operator is the ValueList data value (">", ">=", "==",
                 ' "<", "<=", "!="), not the full-width display text.
-                strCond = " table( """ & sonDef & """ ) " & myEnzan & " " & myValue
+                strCond = " table( """ & colName & """ ) " & myEnzan & " " & myValue
             End If
 
             GetScriptStatement4Condition = True
