@@ -37,10 +37,10 @@ Friend Class TabPagePanel
     Public Sub New(ByVal element As String)
 
         'メイン項目　：　コメント/説明文,属性設定
-        Dim trimedEle() As String = element.Split(CType(",", Char()), 3)
+        Dim trimmedEle() As String = element.Split(CType(",", Char()), 3)
 
         'メイン項目でさらに分割　　 Label名,フォーマット  (Label名は複数行表記可)
-        Dim titleParts() As String = trimedEle(0).Split(CType("=", Char()), 2)
+        Dim titleParts() As String = trimmedEle(0).Split(CType("=", Char()), 2)
 
         ' The element splits at its first two commas into label=title, group text and attributes,
         ' so the attributes keep their own commas. Example: "N=Page1, Count, 整数, 1:10, 5" gives
@@ -48,17 +48,17 @@ Friend Class TabPagePanel
         ' than two commas, or no "=" in the first field, throws.
         tabTitle = titleParts(1).Trim
 
-        Me.Name = trimedEle(0)
+        Me.Name = trimmedEle(0)
         ' Starts far outside the visible area; TabItem.initPage sets the real position.
         Me.Location = New Point(-10000, -10000)
 
-        trimedEle(1) = trimedEle(1).Trim()      'Labelテキスト
-        trimedEle(2) = trimedEle(2).Trim()      '入力するパラメータの属性（説明文）
+        trimmedEle(1) = trimmedEle(1).Trim()      'Labelテキスト
+        trimmedEle(2) = trimmedEle(2).Trim()      '入力するパラメータの属性（説明文）
         ' initPanel must run before tabpanel is read below. A type key it does not recognise
         ' leaves tabpanel Nothing.
-        initPanel(trimedEle(2))
+        initPanel(trimmedEle(2))
         elementLabel.Text = titleParts(0)          'メイン項目labelのタイトル（名前）
-        Me.Text = trimedEle(1)                  'Labelテキスト
+        Me.Text = trimmedEle(1)                  'Labelテキスト
         Me.Font = New Font(Me.Font.Name, Me.Font.Size, FontStyle.Bold)
 
         'タブページパネル内にLabel矯正
@@ -90,7 +90,7 @@ Friend Class TabPagePanel
     '========================================================================================	
     Private Sub initPanel(ByVal element As String)
         Dim strElement As String = element
-        Dim trimedElement() As String, delim(0) As Char
+        Dim trimmedElement() As String, delim(0) As Char
         Dim i As Integer
 
         '入力されたパラメータを解析するためにカンマでセパレート
@@ -99,27 +99,27 @@ Friend Class TabPagePanel
         delim(0) = ","c
         ' Every comma separates a field here, and each field is trimmed. Field 0 is the type key
         ' that picks the panel class.
-        trimedElement = strElement.Split(delim)
+        trimmedElement = strElement.Split(delim)
 
         'Form生成のための属性の解析
-        For i = 0 To trimedElement.Length - 1
-            trimedElement(i) = trimedElement(i).Trim()
+        For i = 0 To trimmedElement.Length - 1
+            trimmedElement(i) = trimmedElement(i).Trim()
         Next
-        Select Case trimedElement(0)
+        Select Case trimmedElement(0)
             Case "整数"
-                tabpanel = New TabNumberPanel(trimedElement, trimedElement(0))
+                tabpanel = New TabNumberPanel(trimmedElement, trimmedElement(0))
             Case "実数"
-                tabpanel = New TabNumberPanel(trimedElement, trimedElement(0))
+                tabpanel = New TabNumberPanel(trimmedElement, trimmedElement(0))
             Case "文字列"
-                tabpanel = New TabPathPanel(trimedElement, trimedElement(0))
+                tabpanel = New TabPathPanel(trimmedElement, trimmedElement(0))
             Case "ファイル"
-                tabpanel = New TabPathPanel(trimedElement, trimedElement(0))
+                tabpanel = New TabPathPanel(trimmedElement, trimmedElement(0))
             Case "カテゴリ"
-                tabpanel = New TabListPanelEX(trimedElement)
+                tabpanel = New TabListPanelEX(trimmedElement)
             Case "リストボックス"
-                tabpanel = New TabListBoxPanelEX(trimedElement)
+                tabpanel = New TabListBoxPanelEX(trimmedElement)
             Case "コンボ"
-                tabpanel = New TabPathPanel(trimedElement, trimedElement(0))
+                tabpanel = New TabPathPanel(trimmedElement, trimmedElement(0))
         End Select
 
     End Sub
