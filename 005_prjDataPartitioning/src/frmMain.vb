@@ -1057,8 +1057,8 @@ Exit_ColSearch:
     ''' </summary>
     Private Sub ultGrid_AfterCellListCloseUp(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles ultGrid.AfterCellListCloseUp
         Dim ultChildRows As Infragistics.Win.UltraWinDataSource.UltraDataRowsCollection
-        Dim OneDimDbl() As Double
-        Dim OneDimInt() As Integer
+        Dim rangeInfo() As Double
+        Dim counts() As Integer
         Dim result() As String
 
         Dim A0 As Double
@@ -1075,8 +1075,8 @@ Exit_ColSearch:
 
         Try
             ReDim result(0)
-            ReDim OneDimInt(0)
-            ReDim OneDimDbl(6)
+            ReDim counts(0)
+            ReDim rangeInfo(6)
 
             ' A negative row index has no data row behind it, so it is ignored.
             If e.Cell.Row.Index < 0 Then Exit Sub
@@ -1128,9 +1128,9 @@ Exit_ColSearch:
                 ultRow.Cells("対象").TabStop = Infragistics.Win.DefaultableBoolean.False
                 ultRow.Cells("対象").Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
 
-                ' result receives the distinct strings and OneDimInt their counts, index for
+                ' result receives the distinct strings and counts their counts, index for
                 ' index.
-                m_vmsObj.getColStringsAndCount(idx, ColIdx, result, OneDimInt)
+                m_vmsObj.getColStringsAndCount(idx, ColIdx, result, counts)
 
                 '取得されたのは、ユニークな文字列とその出現数
 
@@ -1146,7 +1146,7 @@ Exit_ColSearch:
                 For iIdx = 0 To result.Length - 2
                     Try
 
-                        aDouble = Double.Parse(OneDimInt(iIdx).ToString)
+                        aDouble = Double.Parse(counts(iIdx).ToString)
                     Catch ex As Exception
                         aDouble = 0
                     End Try
@@ -1168,9 +1168,9 @@ Exit_ColSearch:
                     ultChildRows(iIdx).Item("選択") = False
 
                     ultChildRows(iIdx).Item("内容") = result(iIdx)
-                    ultChildRows(iIdx).Item("件数") = OneDimInt(iIdx).ToString
+                    ultChildRows(iIdx).Item("件数") = counts(iIdx).ToString
                     Try
-                        aDouble = Double.Parse(OneDimInt(iIdx).ToString)
+                        aDouble = Double.Parse(counts(iIdx).ToString)
                     Catch ex As Exception
                         aDouble = 0
                     End Try
@@ -1197,24 +1197,24 @@ Exit_ColSearch:
                 ' getRangeInfo fills six values, read below in this order: minimum, 0.25 quantile,
                 ' median, 0.75 quantile, maximum, mean. On failure the array is zeroed and all six
                 ' cells show 0.0.
-                If m_vmsObj.getRangeInfo(idx, ColIdx, OneDimDbl) = False Then
+                If m_vmsObj.getRangeInfo(idx, ColIdx, rangeInfo) = False Then
                     MessageBox.Show("vmsObj.getRangeInfoの呼び出しは失敗でした。", Common.strMessageboxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    For iIdx = 0 To OneDimDbl.Length - 1
-                        OneDimDbl(iIdx) = 0
+                    For iIdx = 0 To rangeInfo.Length - 1
+                        rangeInfo(iIdx) = 0
                     Next
                 Else
                     iIdx = 0
-                    A0 = OneDimDbl(iIdx)
+                    A0 = rangeInfo(iIdx)
                     iIdx = iIdx + 1
-                    dblQ1 = OneDimDbl(iIdx)
+                    dblQ1 = rangeInfo(iIdx)
                     iIdx = iIdx + 1
-                    aDouble = OneDimDbl(iIdx)
+                    aDouble = rangeInfo(iIdx)
                     iIdx = iIdx + 1
-                    dblQ3 = OneDimDbl(iIdx)
+                    dblQ3 = rangeInfo(iIdx)
                     iIdx = iIdx + 1
-                    dblMax = OneDimDbl(iIdx)
+                    dblMax = rangeInfo(iIdx)
                     iIdx = iIdx + 1
-                    dblAve = OneDimDbl(iIdx)
+                    dblAve = rangeInfo(iIdx)
 
                 End If
 
