@@ -174,7 +174,6 @@ Public Class frmMain
         Dim dataColItem As String
         Dim sonItemNo As Integer
 
-        Dim ultBand1, ultBand2 As Integer
         Dim condItemsStr As String
         Dim arr() As String
         Dim groupIdx As Integer
@@ -182,7 +181,6 @@ Public Class frmMain
 
         Dim detailIdx As Integer = 0
         Dim targetIdx As Integer
-
 
         Dim ultRow1 As UltraDataRow
         Dim ultSonRow1 As UltraDataRow
@@ -385,8 +383,6 @@ Public Class frmMain
         Dim nScriptLine As Integer
         Dim condMsg As String
 
-
-
         Try
             If Not ScriptMaker() Then
                 makeInfo = False
@@ -553,7 +549,7 @@ Exit_ColSearch:
     ''' </summary>
     Public Sub SetupOutputTableInfo()
         Dim nRowOutput As Integer
-        Dim i, j As Integer
+        Dim i As Integer
         Dim tempStr As String
 
         Try
@@ -641,10 +637,8 @@ Exit_ColSearch:
     ''' Sets drop-down editors on the condition band: the operator list and the column list.
     ''' </summary>
     Private Sub ultGrid_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles ultGrid.InitializeLayout
-        Dim colKey As String = "start..."
+        Dim colKey As String
         Try
-
-            colKey = "条件結合"
 
             colKey = "条件演算"
             e.Layout.Bands(1).Columns(colKey).ValueList = Me.GetKankeiEnzanValueList
@@ -1128,8 +1122,8 @@ Exit_ColSearch:
                 ultRow.Cells("対象").TabStop = Infragistics.Win.DefaultableBoolean.False
                 ultRow.Cells("対象").Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
 
-                ' result receives the distinct strings and counts their counts, index for
-                ' index.
+                ' result receives the distinct strings and counts how often each occurs, index
+                ' for index.
                 m_vmsObj.getColStringsAndCount(idx, ColIdx, result, counts)
 
                 '取得されたのは、ユニークな文字列とその出現数
