@@ -1,6 +1,6 @@
 /*
- * Stand-in for the VMS host program that loads the plug-ins (005_prjDataPartitioning,
- * 006_prjRFMApp); the host itself is not rebuilt. It serves only the members the plug-ins call:
+ * Stand-in for the VMS host program that loads the plug-ins (prjDataPartitioning,
+ * prjRFMApp); the host itself is not rebuilt. It serves only the members the plug-ins call:
  * the data sheet is read from a CSV file (header line, comma-separated, a field in double quotes
  * may hold commas and doubled quotes), info messages are kept
  * as "key<TAB>value" lines in the info file, temp files lie under the system temp folder, and

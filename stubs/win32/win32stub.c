@@ -1,5 +1,5 @@
 /*
- * Stand-in for the user32/kernel32 calls that 007_vmsToSplusForVista declares; Mono loads it in
+ * Stand-in for the user32/kernel32 calls that vmsToSplusForVista declares; Mono loads it in
  * their place through the dllmap entries of the program's .config. There are no windows here:
  * FindWindowA finds none, PostMessageA posts nothing and IsWindow sees no window.
  */
