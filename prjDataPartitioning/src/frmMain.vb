@@ -1545,7 +1545,6 @@ Exit_ColSearch:
         Dim otherName As String
 
         Try
-            resultName = Me.txtScript.Text.Trim
             Me.txtScript.Text = ""
 
             If (ultDataSource.Rows.Count <= 0) Then
